@@ -1,0 +1,197 @@
+Imports System.IO
+Public Class frmCer
+    Dim obj As ComplianceModelResult
+
+
+    Private Sub Form1_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+        View()
+        setTextForm()
+    End Sub
+    Private Sub setTextForm()
+        ' If PlatformType matches no case, MainURL and the title stay as they were.
+        Select Case PlatformType
+            Case cPlatformType.Core
+                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                Me.Text = "Core Certificate" 'https://gw-fatoora.zatca.gov.sa/e-invoicing/core
+                ' Checking a radio button raises its CheckedChanged handler, which sets
+                ' PlatformType and calls this method again.
+                RadioButton1.Checked = True
+
+            Case cPlatformType.dev
+                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                Me.Text = "Developer Certificate" 'http://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal
+                RadioButton3.Checked = True
+            Case cPlatformType.Test
+                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                Me.Text = "Sandbox Certificate" 'https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation
+                RadioButton2.Checked = True
+
+        End Select
+    End Sub
+    Public Sub View()
+        If Dir(ftaxpayer) <> "" Then
+            txtCSR.Text = IO.File.ReadAllText(ftaxpayer)
+        End If
+
+        If Dir(fPrivateKey) <> "" Then
+            txtPrivateKey.Text = IO.File.ReadAllText(fPrivateKey)
+        End If
+        If Dir(fPublicKey) <> "" Then
+            txtPublicKey.Text = IO.File.ReadAllText(fPublicKey)
+        End If
+        If Dir(fCCert) <> "" Then
+            txtCCert.Text = IO.File.ReadAllText(fCCert)
+        End If
+        If Dir(fPublicKey) <> "" Then
+            txtPublicKey.Text = IO.File.ReadAllText(fPublicKey)
+        End If
+        If Dir(fPCert) <> "" Then
+            txtPCert.Text = IO.File.ReadAllText(fPCert)
+        End If
+
+        ' The fields below come from vCSR after decoding the CSR text loaded above.
+        DecodeCSR(txtCSR.Text.ToString)
+        txtAdd.Text = vCSR.Address
+        txtBusCate.Text = vCSR.BusinessCategory
+        txtON.Text = vCSR.O
+        txtOID.Text = vCSR.OrganizationIdentifier
+        txtOUN.Text = vCSR.OU
+        txtSN.Text = vCSR.SerialNumber
+        txtInvType.Text = vCSR.T
+        txtContry.Text = vCSR.C
+
+        txtCN.Text = vCSR.CN
+
+        ' This check also gates the production block, so production access data never loads
+        ' without the compliance model file.
+        If Dir(fCModel) <> "" Then
+
+            ' The compliance access data is shown only when the model file exists and a compliance
+            ' certificate was read; both sides are always evaluated.
+            If File.Exists(fCModel) And txtCCert.Text <> "" Then
+                obj = ZATCASDK.ReadFromBinaryFile(fCModel)
+                If Not IsNothing(obj.binarySecurityToken) Then
+                    txtOTPUser.Text = obj.binarySecurityToken
+                End If
+                If Not IsNothing(obj.secret) Then
+                    txtOTPPass.Text = obj.secret
+                End If
+                If Not IsNothing(obj.requestID) Then
+                    txtCertRequestID.Text = obj.requestID
+                End If
+                ' The field holds nothing after loading; only the text boxes keep the values.
+                obj = Nothing
+            End If
+            If File.Exists(fPModel) And txtPCert.Text <> "" Then
+                Dim pModel As ComplianceModelResult = ZATCASDK.ReadFromBinaryFile(fPModel)
+                If Not IsNothing(pModel.binarySecurityToken) Then
+                    txtPOTPUser.Text = pModel.binarySecurityToken
+                End If
+                If Not IsNothing(pModel.secret) Then
+                    txtPOTPPass.Text = pModel.secret
+                End If
+            End If
+        End If
+
+    End Sub
+    Public Function GetCSR() As String
+
+
+    End Function
+    Private Sub GenCSR()
+        ' Get temp path and files
+        Dim tempFiles As String = System.IO.Path.GetTempPath() ' Get the path of the temporary folder
+        Dim tmpFile As String = System.IO.Path.GetTempFileName() ' Get a temporary file name
+        Dim exc As String = System.IO.Path.GetTempFileName() ' Get another temp file name
+
+        Dim CSRxConf As String = ""
+        Dim CSRxBat As String
+        Select Case PlatformType
+            Case cPlatformType.Core
+                CSRxConf = My.Settings.CSRTemp
+            Case cPlatformType.dev
+                CSRxConf = My.Settings.CSRTempTestDev
+            Case cPlatformType.Test
+                CSRxConf = My.Settings.CSRTempsimulation
+        End Select
+
+        CSRxBat = My.Settings.CSRBAT
+        ' replace path
+        CSRxBat = String.Format(CSRxBat, CertFolderPath, tmpFile, fPrivateKey, fPublicKey, ftaxpayer)
+        ' fill in template with txt box fields
+        CSRxConf = String.Format(CSRxConf, txtCN.Text, txtContry.Text, txtOUN.Text, txtON.Text, txtSN.Text, txtOID.Text, txtInvType.Text, txtAdd.Text, txtBusCate.Text)
+        ' Replace extension of exc to bat ext
+        exc = Strings.Left(exc, Len(exc) - 3)
+        ' Swaps the ".tmp" ending for ".bat" so it runs as a batch file, e.g. "tmp3F2A.tmp"
+        ' becomes "tmp3F2A.bat".
+        exc = exc & "bat"
+
+        ' Save Templates
+        System.IO.File.WriteAllText(exc, CSRxBat)
+        System.IO.File.WriteAllText(tmpFile, CSRxConf)
+
+        ' Call EXE to create CSR Files
+        Dim startInfo As ProcessStartInfo = New ProcessStartInfo(exc)
+        startInfo.RedirectStandardError = False
+        startInfo.RedirectStandardOutput = False
+        startInfo.CreateNoWindow = False
+        startInfo.WindowStyle = ProcessWindowStyle.Hidden
+        startInfo.UseShellExecute = False
+
+        Dim proc As Process = Process.Start(startInfo)
+        Do
+            If proc.HasExited = False Then
+                proc.Refresh() ' Refresh to get updated process info
+
+                If proc.Responding Then
+                    Console.WriteLine("Running")  ' Running: This process has not exited yet
+                Else
+                    Console.WriteLine("Not responding")
+
+                End If
+            End If
+        Loop While Not proc.WaitForExit(1000)
+
+        ' Read CSR Files
+        If Dir(ftaxpayer) <> "" Then
+            txtCSR.Text = IO.File.ReadAllText(ftaxpayer)
+        End If
+
+        If Dir(fPrivateKey) <> "" Then
+            txtPrivateKey.Text = IO.File.ReadAllText(fPrivateKey)
+        End If
+        If Dir(fPublicKey) <> "" Then
+            txtPublicKey.Text = IO.File.ReadAllText(fPublicKey)
+        End If
+
+
+        'delete Temp
+        Kill(exc)
+        Kill(tmpFile)
+
+    End Sub
+
+    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton1.CheckedChanged
+        PlatformType = cPlatformType.Core
+        setTextForm()
+
+    End Sub
+
+    Private Sub RadioButton2_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton2.CheckedChanged
+        PlatformType = cPlatformType.Test
+        setTextForm()
+    End Sub
+
+    Private Sub RadioButton3_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton3.CheckedChanged
+        PlatformType = cPlatformType.dev
+        setTextForm()
+    End Sub
+
+    Private Sub cmdCompliance_Click(sender As Object, e As EventArgs) Handles cmdCreate.Click
+        Dim frm As New frmWazard
+        frm.ShowDialog()
+        ' Reloads everything so the certificate and access data the wizard saved appear.
+        View()
+
+    End Sub
+End Class
