@@ -46,3 +46,19 @@ Public Class WarningModelCollection
         Item = m_WarningModel.Item(index)
     End Function
 End Class
+
+''' <summary>
+''' An error message from the platform; it has the shape of MessageModel.
+''' </summary>
+<ClassInterface(ClassInterfaceType.AutoDual)>
+Public Class ErrorModel
+    Inherits MessageModel
+End Class
+
+''' <summary>
+''' A warning (or info) message from the platform; it has the shape of MessageModel.
+''' </summary>
+<ClassInterface(ClassInterfaceType.AutoDual)>
+Public Class WarningModel
+    Inherits MessageModel
+End Class

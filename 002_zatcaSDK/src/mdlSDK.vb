@@ -32,6 +32,14 @@ Module mdlSDK
     Public CertFolderPath As String = ""
     Public MainURL As String
     Public PlatformType As cPlatformType
+    ' How DecodeCSR finds each field of a CSR made from My.Settings.CSRTemp: the request's
+    ' subjectAltName and certificate template extensions, and the names of the alt_names fields.
+    Public Const OID_Req_SubjectAlternativeName As String = "2.5.29.17"
+    Public Const OID_Req_Title As String = "1.3.6.1.4.1.311.20.2"
+    Public Const OID_Sub_BusinessCategory As String = "BusinessCategory"
+    Public Const OID_Sub_OrganizationIdentifier As String = "UID"
+    Public Const OID_Sub_UID4 As String = "2.5.4.26"
+    Public Const OID_Sub_SurName As String = "SURNAME"
 #End Region
 #Region "Functions"
     Public Function fLoadCertKey(Password As String) As String
@@ -652,7 +660,7 @@ Module mdlSDK
                 vAllChagrg.TaxCategory = "standard"
                 vAllChagrg.Percent = 0
                 vAllChagrg.TaxSchemeID = "VAT"
-                .AllowanceCharge(0) = vAllChagrg
+                .AllowanceChargeList(0) = vAllChagrg
             End If
 
             .ChargeTotalAmount = "0.00000"
