@@ -30,6 +30,7 @@ Public Class ComClassBILL
             tblXML.Columns.Add("path", GetType(String))
             tblXML.Columns.Add("status", GetType(String))
             tblXML.Columns.Add("InvoiceNo", GetType(String))
+            tblXML.Columns.Add("xmlSign", GetType(String))
 
         End If
     End Sub
@@ -150,11 +151,11 @@ Public Class ComClassBILL
 
         Select Case PlatformType
             Case cPlatformType.Core
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                MainURL = My.Settings.GatewayURL & "/core"
             Case cPlatformType.dev
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                MainURL = My.Settings.GatewayURL & "/simulation"
             Case cPlatformType.Test
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                MainURL = My.Settings.GatewayURL & "/developer-portal"
         End Select
 
 
@@ -233,7 +234,7 @@ Public Class ComClassBILL
             Dim vFname As String
             vFname = System.IO.Path.GetFileName(DocSingedName)
 
-            addXmlforSend(vInv.No, vFname, DocSingedName.Replace(vFname, ""))
+            addXmlforSend(vInv.No, vFname & ";", DocSingedName.Replace(vFname, ""))
 
         End If
 
@@ -354,17 +355,21 @@ Public Class ComClassBILL
         End If
 
         dbResult = New dbResultsCollection
+        Dim request As New InvoiceModelRq
+        request.invoice = dataObj.invoice
+        request.invoiceHash = dataObj.invoiceHash
+        request.uuid = dataObj.uuid
+        rrsult = instance.CallReportingInvoices(Clearance_Status.Disabled, AcceptJLanguage.English, Newtonsoft.Json.JsonConvert.SerializeObject(request))
 
-
-        If rrsult.ErrorMessages.Count > 0 Then
-            For i = 0 To rrsult.ErrorMessages.Count - 1
+        If rrsult.validationResults.errorMessages.Count > 0 Then
+            For i = 0 To rrsult.validationResults.errorMessages.Count - 1
                 Dim dbResults As New dbResults
-                dbResults.Erorrs = rrsult.ErrorMessages(i)("message")
-                dbResults.InvDate = rrsult.ErrorMessages(i)("category")
-                dbResults.InvoiceNo = rrsult.ErrorMessages(i)("code")
-                dbResults.InvState = rrsult.ErrorMessages(i)("status")
-                dbResults.InvType = rrsult.ErrorMessages(i)("type")
-                dbResults.Warning = rrsult.ErrorMessages(i)("warning")
+                dbResults.Erorrs = rrsult.validationResults.errorMessages(i).message
+                dbResults.InvDate = rrsult.validationResults.errorMessages(i).category
+                dbResults.InvoiceNo = rrsult.validationResults.errorMessages(i).code
+                dbResults.InvState = rrsult.validationResults.errorMessages(i).status
+                dbResults.InvType = rrsult.validationResults.errorMessages(i).type
+                dbResults.Warning = rrsult.validationResults.status
                 dbResult.Add(dbResults)
 
             Next
@@ -404,17 +409,17 @@ Public Class ComClassBILL
 
         Dim jsonInput As String = Newtonsoft.Json.JsonConvert.SerializeObject(request)
         dbResult = New dbResultsCollection
+        rrsult = instance.CallComplianceInvoices(AcceptJLanguage.English, jsonInput)
 
-
-        If rrsult.ErrorMessages.Count > 0 Then
-            For i = 0 To rrsult.ErrorMessages.Count - 1
+        If rrsult.validationResults.errorMessages.Count > 0 Then
+            For i = 0 To rrsult.validationResults.errorMessages.Count - 1
                 Dim dbResults As New dbResults
-                dbResults.Erorrs = rrsult.ErrorMessages(i)("message")
-                dbResults.InvDate = rrsult.ErrorMessages(i)("category")
-                dbResults.InvoiceNo = rrsult.ErrorMessages(i)("code")
-                dbResults.InvState = rrsult.ErrorMessages(i)("status")
-                dbResults.InvType = rrsult.ErrorMessages(i)("type")
-                dbResults.Warning = rrsult.ErrorMessages(i)("warning")
+                dbResults.Erorrs = rrsult.validationResults.errorMessages(i).message
+                dbResults.InvDate = rrsult.validationResults.errorMessages(i).category
+                dbResults.InvoiceNo = rrsult.validationResults.errorMessages(i).code
+                dbResults.InvState = rrsult.validationResults.errorMessages(i).status
+                dbResults.InvType = rrsult.validationResults.errorMessages(i).type
+                dbResults.Warning = rrsult.validationResults.status
                 dbResult.Add(dbResults)
             Next
         End If
@@ -450,15 +455,15 @@ Public Class ComClassBILL
             Dim X As String = cCustID1.ToString()
 
             Select Case X
-                Case "core"
+                Case "ZATCA-Code-Signing"
                     PlatformType = cPlatformType.Core
-                    MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
-                Case "dev"
+                    MainURL = My.Settings.GatewayURL & "/core"
+                Case "TSTZATCA-Code-Signing"
                     PlatformType = cPlatformType.dev
-                    MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
-                Case "test"
+                    MainURL = My.Settings.GatewayURL & "/simulation"
+                Case "PREZATCA-Code-Signing"
                     PlatformType = cPlatformType.Test
-                    MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                    MainURL = My.Settings.GatewayURL & "/developer-portal"
             End Select
 
             tr.Close()
@@ -470,7 +475,7 @@ Public Class ComClassBILL
         Dim basichash As String
         Dim aInstance As New SDKNETFrameWorkLib.BLL.EInvoiceValidator
         Dim passowrd As String
-        Dim cert1 = New System.Security.Cryptography.X509Certificates.X509Certificate2(fCCert, passowrd)
+        Dim cert1 = New System.Security.Cryptography.X509Certificates.X509Certificate2(TextToByteArray(Decrypt(System.IO.File.ReadAllText(fCCert))), passowrd)
         Dim PrivatKey As String
         PrivatKey = System.IO.File.ReadAllText(fPrivateKey)
         basichash = Convert.ToBase64String(cert1.RawData)
@@ -513,13 +518,8 @@ Public Class ComClassBILL
     Private Function ConvertDataTableToRecordset(
     ByVal dt As DataTable) As ADODB.Recordset
 
-        Dim CID As New Guid("00000514-0000-0010-8000-00AA006D2EA4")
-        ' ADODB connection CLSID.
-
-        Dim cn As ADODB.Recordset = _
-            DirectCast(Activator.CreateInstance(
-                System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(CID)
-            ), ADODB.Recordset)
+        ' ADO's Recordset, made through its ProgId.
+        Dim cn As ADODB.Recordset = DirectCast(CreateObject("ADODB.Recordset"), ADODB.Recordset)
 
         ' Create the ADO Recordset columns from the DataTable columns.
         For Each col As DataColumn In dt.Columns

@@ -11,18 +11,18 @@ Public Class frmCer
         ' If PlatformType matches no case, MainURL and the title stay as they were.
         Select Case PlatformType
             Case cPlatformType.Core
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                MainURL = My.Settings.GatewayURL & "/core"
                 Me.Text = "Core Certificate" 'https://gw-fatoora.zatca.gov.sa/e-invoicing/core
                 ' Checking a radio button raises its CheckedChanged handler, which sets
                 ' PlatformType and calls this method again.
                 RadioButton1.Checked = True
 
             Case cPlatformType.dev
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                MainURL = My.Settings.GatewayURL & "/developer-portal"
                 Me.Text = "Developer Certificate" 'http://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal
                 RadioButton3.Checked = True
             Case cPlatformType.Test
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                MainURL = My.Settings.GatewayURL & "/simulation"
                 Me.Text = "Sandbox Certificate" 'https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation
                 RadioButton2.Checked = True
 

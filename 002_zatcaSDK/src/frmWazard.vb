@@ -51,12 +51,12 @@ Public Class frmWazard
         Select Case PlatformType
 
             Case cPlatformType.Core
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                MainURL = My.Settings.GatewayURL & "/core"
             Case cPlatformType.dev
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                MainURL = My.Settings.GatewayURL & "/developer-portal"
 
             Case cPlatformType.Test
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                MainURL = My.Settings.GatewayURL & "/simulation"
         End Select
 
         obj = zc.ConnectZatcaApiGetCSID4Complaint(txtCSR.Text, txtOTPUser.Text, txtOTPPass.Text, fCModel, fCCert)
@@ -96,12 +96,12 @@ Public Class frmWazard
 
         Select Case PlatformType
             Case cPlatformType.Core
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                MainURL = My.Settings.GatewayURL & "/core"
             Case cPlatformType.dev
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                MainURL = My.Settings.GatewayURL & "/developer-portal"
 
             Case cPlatformType.Test
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                MainURL = My.Settings.GatewayURL & "/simulation"
         End Select
         Try
 
@@ -141,12 +141,12 @@ Public Class frmWazard
         ' radio handlers or setTextForm.
         Select Case PlatformType
             Case cPlatformType.Core
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                MainURL = My.Settings.GatewayURL & "/core"
             Case cPlatformType.dev
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                MainURL = My.Settings.GatewayURL & "/developer-portal"
 
             Case cPlatformType.Test
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                MainURL = My.Settings.GatewayURL & "/simulation"
         End Select
         ' InputBox returns "" on Cancel, and that empty OTP is still sent.
         otp = InputBox("OTP")
@@ -188,12 +188,12 @@ Public Class frmWazard
 
             Select Case PlatformType
                 Case cPlatformType.Core
-                    MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                    MainURL = My.Settings.GatewayURL & "/core"
                 Case cPlatformType.dev
-                    MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                    MainURL = My.Settings.GatewayURL & "/developer-portal"
 
                 Case cPlatformType.Test
-                    MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                    MainURL = My.Settings.GatewayURL & "/simulation"
             End Select
             mySeller.typeID = "TIN"
             mySeller.NO_ID = "399999999900003"
@@ -526,10 +526,7 @@ Public Class frmWazard
         ' escaping.
         CSRTemp = String.Format(CSRTemp, txtCN.Text, txtContry.Text, txtOUN.Text, txtON.Text, txtSN.Text, txtOID.Text, txtInvType.Text, txtAdd.Text, txtBusCate.Text)
 
-        ' This swaps the extension, so ".../CSR/AppCSR.bat" becomes ".../CSR/AppCSR.txt". The
-        ' helper script is written to that name and then started.
-        aPath = Microsoft.VisualBasic.Left(aPath, Len(aPath) - 3)
-        aPath = aPath & "txt"
+        ' The helper script is written to ".../CSR/AppCSR.bat" and then started.
         IO.File.WriteAllText(aPath, CSRData)
         IO.File.WriteAllText(cmdBatFile, CSRTemp)
 
@@ -620,16 +617,16 @@ Public Class frmWazard
         Select Case PlatformType
 
             Case cPlatformType.Core
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/core"
+                MainURL = My.Settings.GatewayURL & "/core"
                 Me.Text = "frmWazard Core"
                 RadioButton1.Checked = True
             Case cPlatformType.dev
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/developer-portal"
+                MainURL = My.Settings.GatewayURL & "/developer-portal"
                 Me.Text = "frmWazard Dev"
                 RadioButton3.Checked = True
 
             Case cPlatformType.Test
-                MainURL = "https://gw-fatoora.zatca.gov.sa/e-invoicing/simulation"
+                MainURL = My.Settings.GatewayURL & "/simulation"
                 Me.Text = "frmWazard Testing"
                 RadioButton2.Checked = True
 

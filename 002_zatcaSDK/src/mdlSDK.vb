@@ -138,8 +138,8 @@ Module mdlSDK
         doc.PreserveWhitespace = True
         doc.Load(xmlPathOK)
         Dim root As Xml.XmlElement = doc.DocumentElement
-        Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference")
-        Dim itemNode As Xml.XmlNode = nodes(1)
+        Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference", GetNsMgr(doc))
+        Dim itemNode As Xml.XmlNode = nodes(2).SelectSingleNode("cac:Attachment/cbc:EmbeddedDocumentBinaryObject", GetNsMgr(doc))
         itemNode.InnerText = result.ResultedValue.ToString
         doc.Save(xmlPathOK)
         Return result.ResultedValue.ToString()
@@ -149,8 +149,8 @@ Module mdlSDK
         doc.PreserveWhitespace = True
         doc.Load(xmlPathOK)
         Dim root As Xml.XmlElement = doc.DocumentElement
-        Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference")
-        Dim itemNode As Xml.XmlNode = nodes(1)
+        Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference", GetNsMgr(doc))
+        Dim itemNode As Xml.XmlNode = nodes(2).SelectSingleNode("cac:Attachment/cbc:EmbeddedDocumentBinaryObject", GetNsMgr(doc))
         Dim vData As String = itemNode.InnerText
 
         Dim tlvDataDecode As List(Of TLVElement) = ConvertBase64ToTLV(vData)
@@ -161,6 +161,7 @@ Module mdlSDK
         If vPayableAmount <> "" Then
             If Val(TaxAmount) <> Val(vPayableAmount) Then
                 tlvDataDecode(3).Value = Encoding.UTF8.GetBytes(vPayableAmount)
+                tlvDataDecode(3).Length = tlvDataDecode(3).Value.Length
             End If
         End If
 
@@ -249,11 +250,11 @@ Module mdlSDK
             doc.Load(path)
 
             Dim root As Xml.XmlElement = doc.DocumentElement
-            Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue")
-            Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID")
-            Dim KIT As Xml.XmlNode = root.SelectSingleNode("cbc:InvoiceTypeCode")
-            Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference")
-            Dim itemNode As Xml.XmlNode = nodes(1)
+            Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue", GetNsMgr(doc))
+            Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID", GetNsMgr(doc))
+            Dim KIT As Xml.XmlNode = root.SelectSingleNode("cbc:InvoiceTypeCode", GetNsMgr(doc))
+            Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference", GetNsMgr(doc))
+            Dim itemNode As Xml.XmlNode = nodes(2).SelectSingleNode("cac:Attachment/cbc:EmbeddedDocumentBinaryObject", GetNsMgr(doc))
 
             Dim xml As String = doc.OuterXml
             Dim base64 As String = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(xml))
@@ -282,7 +283,7 @@ Module mdlSDK
 
             Dim root As Xml.XmlElement = doc.DocumentElement
 
-            Dim signingTime As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:Object/xades:QualifyingProperties/xades:SignedProperties/xades:SignedSignatureProperties/xades:SigningTime")
+            Dim signingTime As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:Object/xades:QualifyingProperties/xades:SignedProperties/xades:SignedSignatureProperties/xades:SigningTime", GetNsMgr(doc))
             SignTime = signingTime.InnerText.Replace("T", "").Replace("Z", "")
 
         Catch ex As Exception
@@ -297,8 +298,8 @@ Module mdlSDK
             doc.PreserveWhitespace = True
 
             Dim root As Xml.XmlElement = doc.DocumentElement
-            Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue")
-            Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID")
+            Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue", GetNsMgr(doc))
+            Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID", GetNsMgr(doc))
 
 
             Dim xml As String = doc.OuterXml
@@ -330,12 +331,12 @@ Module mdlSDK
             doc.LoadXml(docStr)
 
             Dim root As Xml.XmlElement = doc.DocumentElement
-            Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue")
-            Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID")
-            Dim signingTime As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:Object/xades:QualifyingProperties/xades:SignedProperties/xades:SignedSignatureProperties/xades:SigningTime")
+            Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue", GetNsMgr(doc))
+            Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID", GetNsMgr(doc))
+            Dim signingTime As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:Object/xades:QualifyingProperties/xades:SignedProperties/xades:SignedSignatureProperties/xades:SigningTime", GetNsMgr(doc))
 
-            Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference")
-            Dim itemNode As Xml.XmlNode = nodes(1)
+            Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference", GetNsMgr(doc))
+            Dim itemNode As Xml.XmlNode = nodes(2).SelectSingleNode("cac:Attachment/cbc:EmbeddedDocumentBinaryObject", GetNsMgr(doc))
 
 
             Dim xml As String = doc.OuterXml
@@ -353,6 +354,20 @@ Module mdlSDK
 
         Return result
     End Function
+    ''' <summary>The UBL prefixes (cac:, cbc:, ext:, sig:, sac:, ds:, xades:) that the invoice paths use.</summary>
+    Public Function GetNsMgr(doc As Xml.XmlDocument) As Xml.XmlNamespaceManager
+        Dim nsmgr As Xml.XmlNamespaceManager = New Xml.XmlNamespaceManager(doc.NameTable)
+        nsmgr.AddNamespace("", doc.DocumentElement.NamespaceURI)
+        nsmgr.AddNamespace("ext", "urn:oasis:names:specification:ubl:schema:xsd:CommonExtensionComponents-2")
+        nsmgr.AddNamespace("sig", "urn:oasis:names:specification:ubl:schema:xsd:CommonSignatureComponents-2")
+        nsmgr.AddNamespace("sac", "urn:oasis:names:specification:ubl:schema:xsd:SignatureAggregateComponents-2")
+        nsmgr.AddNamespace("ds", "http://www.w3.org/2000/09/xmldsig#")
+        nsmgr.AddNamespace("cac", "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2")
+        nsmgr.AddNamespace("sbc", "urn:oasis:names:specification:ubl:schema:xsd:SignatureBasicComponents-2")
+        nsmgr.AddNamespace("xades", "http://uri.etsi.org/01903/v1.3.2#")
+        nsmgr.AddNamespace("cbc", "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2")
+        Return nsmgr
+    End Function
     Public Function fCreateXMLInv(vInv As clsInvoice) As String
         Dim doc As New Xml.XmlDocument
         Dim nodes As Xml.XmlNodeList
@@ -368,16 +383,7 @@ Module mdlSDK
         doc.Load(xmlFilePath)
         nodes = doc.ChildNodes
         Dim EInvoice As Xml.XmlNode = nodes(0)
-        Dim nsmgr As Xml.XmlNamespaceManager = New Xml.XmlNamespaceManager(New Xml.NameTable())
-        nsmgr.AddNamespace("", doc.DocumentElement.NamespaceURI)
-        nsmgr.AddNamespace("ext", "urn:oasis:names:specification:ubl:schema:xsd:CommonExtensionComponents-2")
-        nsmgr.AddNamespace("sig", "urn:oasis:names:specification:ubl:schema:xsd:CommonSignatureComponents-2")
-        nsmgr.AddNamespace("sac", "urn:oasis:names:specification:ubl:schema:xsd:SignatureAggregateComponents-2")
-        nsmgr.AddNamespace("ds", "http://www.w3.org/2000/09/xmldsig#")
-        nsmgr.AddNamespace("cac", "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2")
-        nsmgr.AddNamespace("sbc", "urn:oasis:names:specification:ubl:schema:xsd:SignatureBasicComponents-2")
-        nsmgr.AddNamespace("xades", "http://uri.etsi.org/01903/v1.3.2#")
-        nsmgr.AddNamespace("cbc", "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2")
+        Dim nsmgr As Xml.XmlNamespaceManager = GetNsMgr(doc)
 
         EInvoice.SelectSingleNode("cbc:ID", nsmgr).InnerText = vInv.No
         EInvoice.SelectSingleNode("cbc:UUID", nsmgr).InnerText = vInv.UUID
@@ -403,10 +409,10 @@ Module mdlSDK
         'cac:TaxSubtotal
         Dim vNodeTxTotal As Xml.XmlNode
         Dim vNodeClone As Xml.XmlNode
-        vNodeTaxCate = EInvoice.ChildNodes(0).SelectSingleNode("cac:TaxTotal", nsmgr)
-        vNodeTxTotal = EInvoice.ChildNodes(0).SelectSingleNode("cac:TaxTotal/cac:TaxSubtotal", nsmgr)
+        vNodeTaxCate = EInvoice.SelectSingleNode("cac:TaxTotal", nsmgr)
+        vNodeTxTotal = EInvoice.SelectSingleNode("cac:TaxTotal/cac:TaxSubtotal", nsmgr)
         Dim vTax As New clsTaxCategory
-        vNodeClone = EInvoice.ChildNodes(0).SelectSingleNode("cac:TaxTotal/cac:TaxSubtotal", nsmgr).CloneNode(True)
+        vNodeClone = EInvoice.SelectSingleNode("cac:TaxTotal/cac:TaxSubtotal", nsmgr).CloneNode(True)
         For i As Double = 0 To Val(vInv.TaxCateCount) - 1
             vTax = vInv.TaxCategoryList(i)
             If i > 0 Then
@@ -760,7 +766,7 @@ Module mdlSDK
             vCSR.O = CStr(subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.O)(0))
             vCSR.OU = CStr(subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.OU)(0))
 
-            Dim skiAsn1 = aNew.GetCertificationRequestInfo().Attributes.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(Function(o) (o.OfType(Of Org.BouncyCastle.Asn1.DerObjectIdentifier)()).Any(Function(oo) oo.Id = OID_Req_SubjectAlternativeName))
+            Dim skiAsn1 = aNew.GetCertificationRequestInfo().Attributes.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(Function(o) (o.OfType(Of Org.BouncyCastle.Asn1.DerObjectIdentifier)()).Any(Function(oo) oo.Id = "1.2.840.113549.1.9.14"))
             Dim snkiAsn1 = skiAsn1.OfType(Of Org.BouncyCastle.Asn1.DerSet)().First()
             Dim subjectAlternateName As Org.BouncyCastle.Asn1.DerOctetString = GetAsn1ObjectRecursive(Of Org.BouncyCastle.Asn1.DerOctetString)(snkiAsn1.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(), OID_Req_SubjectAlternativeName)
             Dim generalNames As Org.BouncyCastle.Asn1.X509.GeneralNames = Org.BouncyCastle.Asn1.X509.GeneralNames.GetInstance(Org.BouncyCastle.Asn1.Asn1Object.FromByteArray(subjectAlternateName.GetOctets))
@@ -778,7 +784,7 @@ Module mdlSDK
                     PlatformType = cPlatformType.Test
             End Select
 
-            Dim dic = directoryName(0).ToString().Split(","c).Select(Function(kvp) kvp.Split("="c)).ToDictionary(Function(kvp) kvp(0), Function(kvp) kvp(1))
+            Dim dic = directoryName(0).Name.ToString().Split(","c).Select(Function(kvp) kvp.Split("="c)).ToDictionary(Function(kvp) kvp(0), Function(kvp) kvp(1))
             vCSR.BusinessCategory = dic(OID_Sub_BusinessCategory).ToString()
             vCSR.OrganizationIdentifier = dic(OID_Sub_OrganizationIdentifier).ToString()
             vCSR.T = dic("T").ToString()
@@ -869,9 +875,9 @@ Module mdlSDK
 
         Dim row As DataRow
         row = tblXML.NewRow
-        row("ID") = ID
+        row("InvoiceNo") = ID
         row("xmlSign") = xmlSign
-        row("sPathXML") = sPathXML
+        row("path") = sPathXML
         row.EndEdit()
         tblXML.Rows.Add(row)
         Dim Trd As New Threading.Thread(Sub() SendXML(row))
@@ -895,9 +901,9 @@ Module mdlSDK
         Dim xmlSign As String
         Dim vComClassBILL As New ComClassBILL
         On Error GoTo ErrHDL
-        vRes = row("ID").ToString
+        vRes = row("InvoiceNo").ToString
         xmlSign = row("xmlSign").ToString
-        sPath = row("sPathXML").ToString
+        sPath = row("path").ToString
         i = InStr(xmlSign, ";", vbBinaryCompare)
         If i > 0 Then
             sInv = Left(xmlSign, i - 1)
@@ -907,16 +913,16 @@ Module mdlSDK
         If sInv = "" Then
             Exit Sub
         End If
-        xmlSign = sPath & xmlSign
+        xmlSign = sPath & sInv
 
-        cert1 = vComClassBILL.GetSecret_PCSID(CertFolderPath & "\", IO.Path.GetFileName(fPModel))
+        cert1 = vComClassBILL.GetSecret_PCSID(fPModel, "")
 
         vreportingResultsModel = vComClassBILL.SendInv(xmlSign, "")
 
         If vreportingResultsModel IsNot Nothing Then
             validationResultsModel = vComClassBILL.SerializeObject(vreportingResultsModel.validationResults)
             Select Case vreportingResultsModel.subType
-                Case "simplified"
+                Case "simplified", "02"
                     If vreportingResultsModel.status <> "reporting" Then
                         If UCase(vreportingResultsModel.clearanceStatus) = "CLEARED" Or UCase(vreportingResultsModel.clearanceStatus) = "REPORTED" Then 'VALID INV
                             If vreportingResultsModel.invoiceHash = "" Then
@@ -935,7 +941,7 @@ Module mdlSDK
                             dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
                         End If
                     End If
-                Case "standard"
+                Case "standard", "01"
                     If UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Or UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Then 'VALID INV
                         dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsModel) & "',StatusCode='" & SqlQuote(vreportingResultsModel.reportingStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
                     Else
@@ -946,13 +952,13 @@ Module mdlSDK
             vreportingResultsModel.reportingStatus = "REPORTED"
         End If
 
-        row("reportingResultsModel") = vreportingResultsModel.reportingStatus.ToString
+        row("status") = vreportingResultsModel.reportingStatus.ToString
         row.EndEdit()
         Exit Sub
 ErrHDL:
         xmlSign = "Invalid Invoice"
         vreportingResultsModel.reportingStatus = "REPORTED"
-        row("reportingResultsModel") = vreportingResultsModel.reportingStatus.ToString
+        row("status") = vreportingResultsModel.reportingStatus.ToString
         row.EndEdit()
     End Sub
 #End Region

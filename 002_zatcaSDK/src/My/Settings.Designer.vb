@@ -193,6 +193,18 @@ Namespace My
                 Me("CSRTempTestDev") = value
             End Set
         End Property
+        
+        <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://gw-fatoora.zatca.gov.sa/e-invoicing")>  _
+        Public Property GatewayURL() As String
+            Get
+                Return CType(Me("GatewayURL"),String)
+            End Get
+            Set
+                Me("GatewayURL") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
