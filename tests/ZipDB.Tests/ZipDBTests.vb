@@ -1,0 +1,57 @@
+Imports System.IO.Compression
+
+''' <summary>Module1 ends the process with End, so each test starts the built program.</summary>
+Public Class ZipDBTests
+    Private ReadOnly work As String = Path.Combine(Path.GetTempPath(), "zipdb-" & Guid.NewGuid().ToString("N"))
+
+    Private Sub Run(ByVal commandLine As String)
+        Dim exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ZipDB.exe")
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & commandLine) With {.UseShellExecute = False, .WorkingDirectory = work}
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p = Process.Start(info)
+            Assert.True(p.WaitForExit(60000))
+            Assert.Equal(0, p.ExitCode)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BackupWritesADatedZipHoldingTheFile()
+        Directory.CreateDirectory(Path.Combine(work, "backups"))
+        File.WriteAllText(Path.Combine(work, "accounts.mdb"), "ledger rows")
+        Dim before = DateTime.Now.AddSeconds(-1)
+
+        Run("accounts.mdb/-backups")
+
+        Dim zip = Assert.Single(Directory.GetFiles(Path.Combine(work, "backups")))
+        Dim name = Path.GetFileName(zip)
+        Assert.StartsWith("DB-accounts-", name)
+        Dim stamp = DateTime.ParseExact(name.Substring(12, 19), "yyyy-MM-dd-HH-mm-ss", Nothing)
+        Assert.InRange(stamp, before.AddSeconds(-1), DateTime.Now.AddSeconds(1))
+        Using archive = ZipFile.OpenRead(zip)
+            Dim entry = Assert.Single(archive.Entries)
+            Assert.Equal("accounts.mdb", entry.FullName)
+            Using reader As New StreamReader(entry.Open())
+                Assert.Equal("ledger rows", reader.ReadToEnd())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PruneDeletesAllButTheNewestTwentyBackupsOfTheFile()
+        Dim folder = Path.Combine(work, "backups")
+        Directory.CreateDirectory(folder)
+        For n = 1 To 25
+            File.WriteAllText(Path.Combine(folder, String.Format("DB-accounts-2026-01-{0:00}-10-00-00.zip", n)), "")
+        Next
+        ' Sorts first, so it is among the oldest six by name (26 files: the first 6 are looked at), but it is not a backup of accounts.
+        File.WriteAllText(Path.Combine(folder, "A-other-2026-01-01.zip"), "")
+
+        Run("/b-accounts.mdb/-backups")
+
+        Dim remaining = Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal).ToList()
+        Assert.Equal(21, remaining.Count)
+        Assert.Equal("A-other-2026-01-01.zip", remaining(0))
+        Assert.Equal("DB-accounts-2026-01-06-10-00-00.zip", remaining(1))
+        Assert.Equal("DB-accounts-2026-01-25-10-00-00.zip", remaining(20))
+    End Sub
+End Class
