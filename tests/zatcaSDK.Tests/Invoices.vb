@@ -70,6 +70,7 @@ Public Module Invoices
         m.AddNamespace("cac", "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2")
         m.AddNamespace("cbc", "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2")
         m.AddNamespace("ds", "http://www.w3.org/2000/09/xmldsig#")
+        m.AddNamespace("ext", "urn:oasis:names:specification:ubl:schema:xsd:CommonExtensionComponents-2")
         Return m
     End Function
 
