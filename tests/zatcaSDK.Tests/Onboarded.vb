@@ -1,16 +1,42 @@
 Imports System.Net.Sockets
 Imports zatcaSDK
 
-''' <summary>
-''' A taxpayer folder with a key and CSR made from the project's own template and CSRBAT lines,
-''' the gateway stand-in on a free port of 127.0.0.1, and the licence state set by this call.
-''' Compliance and production credentials come from the stand-in as the wizard gets them.
-''' </summary>
-Public Class Onboarded
-    Implements IDisposable
-
+''' <summary>A taxpayer folder with a key and CSR made from the project's own template and CSRBAT lines.</summary>
+Public Class TaxpayerFolder
     Public Const VAT As String = "399999999900003"
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "zatca-" & Guid.NewGuid().ToString("N"))
+
+    ''' <summary>A path of the project's (with backslashes) as openssl, which has no MONO_IOMAP, sees it.</summary>
+    Public Shared Function fn(ByVal projectPath As String) As String
+        Return projectPath.Replace("\", "/")
+    End Function
+
+    ''' <summary>Fills the CSR template and runs the openssl lines of My.Settings.CSRBAT.</summary>
+    Public Sub MakeCsr(ByVal template As String, ByVal serial As String)
+        Dim keys = Path.Combine(Folder, "ZATCA", VAT)
+        Directory.CreateDirectory(keys)
+        Dim conf = Path.Combine(Folder, "csr.cnf")
+        File.WriteAllText(conf, String.Format(template, "EGS1-886431145", "SA", "Riyadh Branch", "Maximum Speed Tech Supply LTD", serial, VAT, "1100", "RRRD2929", "Supply activities"))
+        Dim script = String.Format(Global.zatcaSDK.My.MySettings.Default.CSRBAT, Folder, conf, keys & "/PrivateKey.pem", keys & "/PublicKey.pem", keys & "/taxpayer.csr")
+        For Each line In script.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("openssl"))
+            Using p = Process.Start(New ProcessStartInfo("/bin/sh", "-c """ & line & """") With {.UseShellExecute = False, .RedirectStandardError = True})
+                Dim err = p.StandardError.ReadToEnd()
+                p.WaitForExit()
+                Assert.True(p.ExitCode = 0, line & ": " & err)
+            End Using
+        Next
+    End Sub
+End Class
+
+''' <summary>
+''' The taxpayer folder set up through ComClassBILL, the gateway stand-in on a free port of
+''' 127.0.0.1, and the licence state set by this call. Compliance and production credentials come
+''' from the stand-in as the wizard gets them.
+''' </summary>
+Public Class Onboarded
+    Inherits TaxpayerFolder
+    Implements IDisposable
+
     Public ReadOnly Bill As ComClassBILL
     Private ReadOnly gateway As Process
 
@@ -35,27 +61,6 @@ Public Class Onboarded
         Dim production = sdk.Getproductioncsids(compliance.binarySecurityToken, compliance.secret, "{""compliance_request_id"": """ & compliance.requestID & """}")
         WriteToBinaryFile(fPModel, production, False)
         SaveCetificateASCer(fPCert, production)
-    End Sub
-
-    ''' <summary>A path of the project's (with backslashes) as openssl, which has no MONO_IOMAP, sees it.</summary>
-    Public Shared Function fn(ByVal projectPath As String) As String
-        Return projectPath.Replace("\", "/")
-    End Function
-
-    ''' <summary>Fills the CSR template and runs the openssl lines of My.Settings.CSRBAT.</summary>
-    Public Sub MakeCsr(ByVal template As String, ByVal serial As String)
-        Dim keys = Path.Combine(Folder, "ZATCA", VAT)
-        Directory.CreateDirectory(keys)
-        Dim conf = Path.Combine(Folder, "csr.cnf")
-        File.WriteAllText(conf, String.Format(template, "EGS1-886431145", "SA", "Riyadh Branch", "Maximum Speed Tech Supply LTD", serial, VAT, "1100", "RRRD2929", "Supply activities"))
-        Dim script = String.Format(Global.zatcaSDK.My.MySettings.Default.CSRBAT, Folder, conf, keys & "/PrivateKey.pem", keys & "/PublicKey.pem", keys & "/taxpayer.csr")
-        For Each line In script.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("openssl"))
-            Using p = Process.Start(New ProcessStartInfo("/bin/sh", "-c """ & line & """") With {.UseShellExecute = False, .RedirectStandardError = True})
-                Dim err = p.StandardError.ReadToEnd()
-                p.WaitForExit()
-                Assert.True(p.ExitCode = 0, line & ": " & err)
-            End Using
-        Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

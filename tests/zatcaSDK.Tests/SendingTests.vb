@@ -54,7 +54,7 @@ Public Class SendingTests
     <Fact>
     Public Sub OnboardingCallsRefuseWithoutOTPOrWithAnotherRequestAndRenew()
         Dim sdk As New ZATCASDK()
-        Dim csr = File.ReadAllText(Onboarded.fn(ftaxpayer))
+        Dim csr = File.ReadAllText(TaxpayerFolder.fn(ftaxpayer))
         Dim noOtp = sdk.ConnectZatcaApiGetCSID4Complaint(csr, "", "", IO.Path.Combine(env.Folder, "x.bin"), IO.Path.Combine(env.Folder, "x.pem"))
         Assert.Null(noOtp.binarySecurityToken)
         Assert.Contains("400", noOtp.dispositionMessage)
