@@ -172,17 +172,23 @@ Public Class frmCer
     End Sub
 
     Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton1.CheckedChanged
+        ' The button that is unchecked raises this too; acting on it would check it again, endlessly.
+        If Not RadioButton1.Checked Then Exit Sub
         PlatformType = cPlatformType.Core
         setTextForm()
 
     End Sub
 
     Private Sub RadioButton2_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton2.CheckedChanged
+        ' The button that is unchecked raises this too; acting on it would check it again, endlessly.
+        If Not RadioButton2.Checked Then Exit Sub
         PlatformType = cPlatformType.Test
         setTextForm()
     End Sub
 
     Private Sub RadioButton3_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton3.CheckedChanged
+        ' The button that is unchecked raises this too; acting on it would check it again, endlessly.
+        If Not RadioButton3.Checked Then Exit Sub
         PlatformType = cPlatformType.dev
         setTextForm()
     End Sub

@@ -704,7 +704,8 @@ Public Class frmWazard
     End Sub
 
     Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
-        Me.Dispose()
+        ' Close, not Dispose: disposing a form shown with ShowDialog (from frmCer) never returns under Mono.
+        Me.Close()
     End Sub
     ''' <summary>
     ''' Shared with the worker in subProgress; setting it False ends the spinner loop.
