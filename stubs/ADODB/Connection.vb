@@ -15,8 +15,15 @@ Public Class Connection
 
     ''' <summary>Runs one statement; a query's rows come back as a Recordset, as in ADO.</summary>
     Public Function Execute(ByVal CommandText As String) As Recordset
+        Return Run(CommandText, New List(Of Parameter))
+    End Function
+
+    Friend Function Run(ByVal CommandText As String, ByVal parameters As List(Of Parameter)) As Recordset
         SyncLock Me
             Using cmd As New SqliteCommand(CommandText, cn)
+                For Each p In parameters
+                    cmd.Parameters.Add(New SqliteParameter With {.Value = p.Value})
+                Next
                 Using reader = cmd.ExecuteReader()
                     Dim rs As New Recordset
                     For i = 0 To reader.FieldCount - 1

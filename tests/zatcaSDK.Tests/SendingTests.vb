@@ -70,12 +70,18 @@ Public Class SendingTests
         Assert.NotEqual(ZATCASDK.ReadFromBinaryFile(fPModel).binarySecurityToken, renewed.binarySecurityToken)
     End Sub
 
+    Private Shared Function Run(ByVal db As ADODB.Connection, ByVal sql As String, ByVal id As String) As ADODB.Recordset
+        Dim cmd As New ADODB.Command With {.ActiveConnection = db, .CommandText = sql}
+        cmd.Parameters.Append(cmd.CreateParameter("ID", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 20, id))
+        Return cmd.Execute()
+    End Function
+
     <Fact>
     Public Sub AutomaticSendingUpdatesTheInvoiceRowAndTheQueue()
         Dim db As New ADODB.Connection
         db.Open("Data Source=" & IO.Path.Combine(env.Folder, "accounts.db"))
         db.Execute(File.ReadAllText("tblInvoices.sql"))
-        db.Execute("insert into tblInvoices (ID) values ('500')")
+        Run(db, "insert into tblInvoices (ID) values (?)", "500")
         env.Bill.setDBConn = db
         env.Bill.AutoXMLSending = True
         Try
@@ -83,7 +89,7 @@ Public Class SendingTests
             Signed(Simplified("501"))
             Dim row As ADODB.Recordset = Nothing
             For i = 1 To 100
-                row = db.Execute("select updated, StatusCode, XmlStat, ValRes from tblInvoices where ID = '500'")
+                row = Run(db, "select updated, StatusCode, XmlStat, ValRes from tblInvoices where ID = ?", "500")
                 If row.Fields("updated").Value IsNot DBNull.Value Then Exit For
                 Threading.Thread.Sleep(200)
             Next
