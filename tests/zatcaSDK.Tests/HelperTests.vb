@@ -57,6 +57,20 @@ Public Class HelperTests
     End Sub
 
     <Fact>
+    Public Sub GatewayClassRefusesToStartOnceTheXmlLibraryTrialHasEnded()
+        Dim trial = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".chilkat_trial")
+        Dim saved = IO.File.ReadAllText(trial)
+        Try
+            IO.File.WriteAllText(trial, DateTime.UtcNow.AddDays(-31).ToString("o"))
+            Dim refused = Assert.Throws(Of Exception)(Function() New ZATCASDK())
+            Assert.Contains("trial", refused.Message)
+        Finally
+            IO.File.WriteAllText(trial, saved)
+        End Try
+        Assert.NotNull(New ZATCASDK())
+    End Sub
+
+    <Fact>
     Public Sub SigningPiecesSignACallersDocument()
         Dim certificate = Decrypt(IO.File.ReadAllText(fPCert))
         env.Bill.SetCert = certificate

@@ -28,8 +28,8 @@ Public Class InvoiceXmlTests
         Dim order = doc.DocumentElement.ChildNodes.OfType(Of XmlElement)().Select(Function(e) e.Name).ToList()
         Assert.Equal({"ext:UBLExtensions", "cbc:ID", "cbc:ProfileID", "cbc:UUID", "cbc:IssueDate", "cbc:IssueTime", "cbc:InvoiceTypeCode", "cbc:DocumentCurrencyCode", "cbc:TaxCurrencyCode", "cbc:LineCountNumeric"}, order.Take(10))
         Assert.Equal(3, order.Where(Function(n) n = "cac:AdditionalDocumentReference").Count())
-        Assert.Equal("SAR", doc.DocumentElement.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PayableAmount/@currencyID", Ns(doc)).Value)
-        Assert.Equal({"Laptop", "Bread"}, doc.DocumentElement.SelectNodes("cac:InvoiceLine/cac:Item/cbc:Name", Ns(doc)).OfType(Of XmlNode).Select(Function(n) n.InnerText))
+        Assert.Equal("SAR", doc.DocumentElement.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PayableAmount/@currencyID", GetNsMgr(doc)).Value)
+        Assert.Equal({"Laptop", "Bread"}, doc.DocumentElement.SelectNodes("cac:InvoiceLine/cac:Item/cbc:Name", GetNsMgr(doc)).OfType(Of XmlNode).Select(Function(n) n.InnerText))
     End Sub
 
     <Fact>
@@ -79,7 +79,7 @@ Public Class InvoiceXmlTests
         inv.BillIssueDate = "2026-12-01"
         Dim doc = Xml(inv)
 
-        Dim id = doc.DocumentElement.SelectSingleNode("cac:TaxTotal/cac:TaxSubtotal/cac:TaxCategory/cbc:ID", Ns(doc))
+        Dim id = doc.DocumentElement.SelectSingleNode("cac:TaxTotal/cac:TaxSubtotal/cac:TaxCategory/cbc:ID", GetNsMgr(doc))
         Assert.Equal("UN/ECE 5305", id.Attributes("schemeID").Value)
         Assert.Equal("3", id.Attributes("schemeAgencyID").Value)
         Assert.Null(At(doc, "cac:TaxTotal/cac:TaxSubtotal/cac:TaxCategory/cbc:TaxExemptionReasonCode"))
@@ -94,9 +94,9 @@ Public Class InvoiceXmlTests
 
         Assert.Equal(inv.UUID, At(doc, "cbc:UUID"))
         Assert.Equal("100", At(doc, "cbc:ID"))
-        Assert.Equal(2, doc.DocumentElement.SelectNodes("cac:TaxTotal/cac:TaxSubtotal", Ns(doc)).Count)
+        Assert.Equal(2, doc.DocumentElement.SelectNodes("cac:TaxTotal/cac:TaxSubtotal", GetNsMgr(doc)).Count)
         Assert.Equal("Export of goods", At(doc, "cac:TaxTotal/cac:TaxSubtotal[2]/cac:TaxCategory/cbc:TaxExemptionReason"))
-        Assert.Equal({"Laptop", "Bread"}, doc.DocumentElement.SelectNodes("cac:InvoiceLine/cac:Item/cbc:Name", Ns(doc)).OfType(Of XmlNode).Select(Function(n) n.InnerText))
+        Assert.Equal({"Laptop", "Bread"}, doc.DocumentElement.SelectNodes("cac:InvoiceLine/cac:Item/cbc:Name", GetNsMgr(doc)).OfType(Of XmlNode).Select(Function(n) n.InnerText))
         Assert.Equal("100.00", At(doc, "cac:InvoiceLine[1]/cac:Price/cac:AllowanceCharge/cbc:Amount"))
         Assert.Equal("Fatoora Samples LTD", At(doc, "cac:AccountingCustomerParty/cac:Party/cac:PartyLegalEntity/cbc:RegistrationName"))
         Assert.Contains(inv.UUID, File.ReadAllText("UBL2.1/xml/Standard_InvoiceActual.xml"))

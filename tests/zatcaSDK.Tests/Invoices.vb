@@ -64,15 +64,6 @@ Public Module Invoices
         inv.PayableAmount = inv.TaxInclusiveAmount
     End Sub
 
-    Public Function Ns(ByVal doc As XmlDocument) As XmlNamespaceManager
-        Dim m As New XmlNamespaceManager(doc.NameTable)
-        m.AddNamespace("inv", "urn:oasis:names:specification:ubl:schema:xsd:Invoice-2")
-        m.AddNamespace("cac", "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2")
-        m.AddNamespace("cbc", "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2")
-        m.AddNamespace("ds", "http://www.w3.org/2000/09/xmldsig#")
-        m.AddNamespace("ext", "urn:oasis:names:specification:ubl:schema:xsd:CommonExtensionComponents-2")
-        Return m
-    End Function
 
     Public Function Read(ByVal xml As String) As XmlDocument
         Dim doc As New XmlDocument With {.PreserveWhitespace = True}
@@ -82,7 +73,7 @@ Public Module Invoices
 
     ''' <summary>The text at an XPath under the root, or Nothing.</summary>
     Public Function At(ByVal doc As XmlDocument, ByVal xpath As String) As String
-        Dim node = doc.DocumentElement.SelectSingleNode(xpath, Ns(doc))
+        Dim node = doc.DocumentElement.SelectSingleNode(xpath, GetNsMgr(doc))
         Return node?.InnerText
     End Function
 

@@ -75,7 +75,7 @@ Public Class SigningTests
         Dim inv = Standard("105")
         Dim path = Sign(inv)
         Dim doc = Read(File.ReadAllText(path))
-        doc.DocumentElement.SelectSingleNode("cac:AdditionalDocumentReference[cbc:ID='QR']/cac:Attachment/cbc:EmbeddedDocumentBinaryObject", Ns(doc)).InnerText = ""
+        doc.DocumentElement.SelectSingleNode("cac:AdditionalDocumentReference[cbc:ID='QR']/cac:Attachment/cbc:EmbeddedDocumentBinaryObject", GetNsMgr(doc)).InnerText = ""
         doc.Save(path)
 
         Dim qr = env.Bill.AddQR2XML(path)
