@@ -42,8 +42,4 @@ Public Class Connection
             End Using
         End SyncLock
     End Function
-
-    Public Sub Close()
-        cn.Close()
-    End Sub
 End Class

@@ -80,7 +80,7 @@ Public Class Fields
             Else
                 i = CInt(Index)
             End If
-            Return New Field(owner, i, names(i))
+            Return New Field(owner, i)
         End Get
     End Property
 End Class
@@ -88,12 +88,10 @@ End Class
 Public Class Field
     Private ReadOnly owner As Recordset
     Private ReadOnly index As Integer
-    Public ReadOnly Property Name As String
 
-    Friend Sub New(ByVal rs As Recordset, ByVal i As Integer, ByVal fieldName As String)
+    Friend Sub New(ByVal rs As Recordset, ByVal i As Integer)
         owner = rs
         index = i
-        Name = fieldName
     End Sub
 
     Public Property Value As Object

@@ -44,11 +44,12 @@ Public Class Gateway
             Answer(context, 400, Disposition("The request body is not JSON: " & ex.Message))
             Return
         End Try
-        If method = "POST" AndAlso path.EndsWith("/compliance") Then
+        ' A compliance certificate (POST /compliance) or a renewed production one (PATCH) for an OTP.
+        If (method = "POST" AndAlso path.EndsWith("/compliance")) OrElse (method = "PATCH" AndAlso path.EndsWith("/production/csids")) Then
             If String.IsNullOrEmpty(context.Request.Headers("OTP")) Then
                 Answer(context, 400, Disposition("The OTP header is missing."))
             Else
-                Issue(context, ReadCsr(body), False)
+                Issue(context, ReadCsr(body), method = "PATCH")
             End If
         ElseIf method = "POST" AndAlso path.EndsWith("/production/csids") Then
             Dim user = Authorized(context, False)
@@ -57,12 +58,6 @@ Public Class Gateway
                 Answer(context, 400, Disposition("The compliance_request_id does not match the compliance credentials."))
             Else
                 Issue(context, user.Request, True)
-            End If
-        ElseIf method = "PATCH" AndAlso path.EndsWith("/production/csids") Then
-            If String.IsNullOrEmpty(context.Request.Headers("OTP")) Then
-                Answer(context, 400, Disposition("The OTP header is missing."))
-            Else
-                Issue(context, ReadCsr(body), True)
             End If
         ElseIf method = "POST" AndAlso path.EndsWith("/compliance/invoices") Then
             If Authorized(context, False) IsNot Nothing Then CheckInvoice(context, body, "compliance")

@@ -6,18 +6,13 @@ Imports System.Runtime.InteropServices
 Public Class DOMDocument
     Public Property async As Boolean = True
 
-    ''' <summary>The loaded document; Nothing until load succeeds.</summary>
-    Public Property documentElement As System.Xml.XmlElement
-
     ''' <summary>Loads the file as a DOM document would: False when it is missing or not XML.</summary>
     Public Function load(ByVal path As String) As Boolean
-        Dim doc As New System.Xml.XmlDocument
         Try
-            doc.Load(path)
+            Call New System.Xml.XmlDocument().Load(path)
         Catch ex As Exception
             Return False
         End Try
-        documentElement = doc.DocumentElement
         Return True
     End Function
 End Class
