@@ -31,23 +31,29 @@ Module Module1
                 zip.Dispose()
             End Using
         Catch ex As Exception
-
+            ' No backup was written: say why, and end with a failure code below.
+            Console.Error.WriteLine(ex.Message)
+            Environment.ExitCode = 1
         End Try
 
         If File.Exists(tmp) AndAlso "tmp" = Right(tmp, 3) Then
             File.Delete(tmp)
         End If
+        ' End itself always ends with code 0.
+        If Environment.ExitCode <> 0 Then Environment.Exit(Environment.ExitCode)
         End
     End Sub
     Public Sub delFileBackZip(folderPath As String)
         Dim flag, i As Integer
         Dim sourceFile = Path.GetFileNameWithoutExtension(sourcePath)
         If Directory.Exists(folderPath) Then
-            Dim files As List(Of String) = Directory.GetFiles(folderPath).ToList
+            ' Only this database's backups, as CompressFile names them: other databases' zips, and
+            ' those of a database whose name starts with this one, are neither counted nor deleted.
+            Dim files As List(Of String) = Directory.GetFiles(folderPath, "DB-" & sourceFile & "-????-??-??-??-??-??.zip").ToList
             files.Sort()
             If files.Count > 20 Then
                 ' The names hold a yyyy-MM-dd-HH-mm-ss stamp, so the sort runs oldest first and
-                ' only indexes below Count-20 are removed; 25 files check indexes 0 to 4.
+                ' only indexes below Count-20 are removed; 25 backups check indexes 0 to 4.
                 For i = 0 To files.Count - 21
                     ' The match is case-insensitive against the full path, and a nonzero InStr
                     ' counts as True.
