@@ -261,6 +261,8 @@ Public Class ComClassBILL
         Dim thing As Object
         Using stream As System.IO.Stream = System.IO.File.Open("c:\pp\wd\TestZatca.dat", IO.FileMode.Open)
             Dim bformatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            ' The file holds a ComplianceModelResult, the one serializable class here; no other type is made from it.
+            bformatter.Binder = New ComplianceModelResultBinder()
 
             thing = bformatter.Deserialize(stream)
         End Using
@@ -268,6 +270,15 @@ Public Class ComClassBILL
         MsgBox("using class DONE.")
 
     End Sub
+
+    Private Class ComplianceModelResultBinder
+        Inherits Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            If typeName <> GetType(ComplianceModelResult).FullName Then Throw New Runtime.Serialization.SerializationException("A " & typeName & " is not read from this file.")
+            Return GetType(ComplianceModelResult)
+        End Function
+    End Class
 #End Region
 
     Shared Sub SaveInvoice(Inv As String, path As String)
@@ -375,6 +386,7 @@ Public Class ComClassBILL
             Next
         End If
 
+        Reporting = True
     End Function
 
     Function SerializeObject(ByVal dataObj As Object) As String

@@ -78,7 +78,7 @@ Public Class DebitInvoiceDTo
     ''' </summary>
     Public TaxAmountE As String = "0"
     Public TaxableAmountE As String = ""
-    Public TaxCategoryE As String = "Z"
+    Public TaxCategoryE As String = "E"
     Public TaxCategoryPercentE As String = "0"
     Public TaxSchemeE As String = "VAT"
 

@@ -58,8 +58,13 @@ Public Class UBLInvoices
 
 
         ' SignDocument below takes a path, not a string, so the unsigned XML has to be on disk at
-        ' DocSingedPath before signing. WriteFile returns False on failure instead of throwing.
+        ' DocSingedPath before signing. WriteFile returns False on failure instead of throwing, and
+        ' then nothing is signed: the model carries the error and no invoice.
         success = outerSb.WriteFile(DocSingedPath, "utf-8", False)
+        If Not success Then
+            objInvoiceModel.ErrorMessage = "The invoice could not be written to " & DocSingedPath
+            Return objInvoiceModel
+        End If
 
         Dim zatcaQR As New BLL.QRValidator
         Dim objSig As New BLL.EInvoiceSigningLogic
@@ -91,6 +96,8 @@ Public Class UBLInvoices
 
         Dim strSigned As String = objResult.ResultedValue
         objInvoiceModel.ErrorMessage = objResult.ErrorMessage
+        ' A failed signing leaves the unsigned file as it is and returns the model with its error.
+        If objResult.ErrorMessage <> "" Then Return objInvoiceModel
 
         ' The signed text replaces the unsigned file in place. fFixQR2XML and fGetInvoiceModel
         ' both read DocSingedPath, so this write has to come before them.
@@ -100,8 +107,8 @@ Public Class UBLInvoices
 
         fFixQR2XML(DocSingedPath, Invoice.IssueTime, Invoice.PayableAmount)
 
-        ' The returned model is the one built from the file on disk. Values assigned to
-        ' objInvoiceModel earlier in this method are not carried into it.
+        ' The returned model is the one built from the file on disk; signing went well, so no
+        ' error message is lost with the model it replaces.
         objInvoiceModel = fGetInvoiceModel(DocSingedPath)
 
         Return objInvoiceModel
@@ -180,7 +187,7 @@ Public Class UBLInvoices
 
         End If
 
-        If Not CBool(Invoice.InvoiceTypeCode = "381") And Not CBool(Invoice.InvoiceTypeCode = "381") And CBool(Val(Invoice.PrepaidAmount) = 0) Then
+        If Not CBool(Invoice.InvoiceTypeCode = "381") And Not CBool(Invoice.InvoiceTypeCode = "383") And CBool(Val(Invoice.PrepaidAmount) = 0) Then
             outerXml.UpdateChildContent("cbc:LineCountNumeric", Invoice.LineCount)
 
         End If
@@ -205,7 +212,7 @@ Public Class UBLInvoices
         outerXml.UpdateChildContent("cac:AdditionalDocumentReference#2|cac:Attachment|cbc:EmbeddedDocumentBinaryObject", Invoice.QR)
 
 
-        outerXml.UpdateChildContent("cac:AccountingSupplierParty|cac:Party|cbc:EndpointID", "3452345678")
+        outerXml.UpdateChildContent("cac:AccountingSupplierParty|cac:Party|cbc:EndpointID", Invoice.Seller.IDTax)
         outerXml.UpdateChildContent("", "")
         ' In VB, Nothing compares equal to "", so a Nothing NO_ID is treated like an empty one and
         ' PartyIdentification is left out. Its schemeID attribute comes from typeIDName.

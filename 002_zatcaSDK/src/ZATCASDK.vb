@@ -411,9 +411,11 @@ Public Class ZATCASDK
 
 
             httpWebRequest.Headers("Accept-Language") = vAcceptJLanguage.ToString
-            ' Renewal authenticates with the one-time password header rather than Basic auth.
+            ' Renewal takes the one-time password header besides Basic auth with the production
+            ' credentials that the caller passes.
             httpWebRequest.Headers("OTP") = OTP
             httpWebRequest.Headers("Accept-Version") = "V2"
+            httpWebRequest.Headers("Authorization") = GetBasicAuthHeader(userName, pass)
 
             httpWebRequest.ContentType = "application/json"
 

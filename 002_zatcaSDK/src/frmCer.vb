@@ -120,7 +120,8 @@ Public Class frmCer
         CSRxBat = String.Format(CSRxBat, CertFolderPath, tmpFile, fPrivateKey, fPublicKey, ftaxpayer)
         ' fill in template with txt box fields
         CSRxConf = String.Format(CSRxConf, txtCN.Text, txtContry.Text, txtOUN.Text, txtON.Text, txtSN.Text, txtOID.Text, txtInvType.Text, txtAdd.Text, txtBusCate.Text)
-        ' Replace extension of exc to bat ext
+        ' Replace extension of exc to bat ext; the empty temp file of the old name goes.
+        File.Delete(exc)
         exc = Strings.Left(exc, Len(exc) - 3)
         ' Swaps the ".tmp" ending for ".bat" so it runs as a batch file, e.g. "tmp3F2A.tmp"
         ' becomes "tmp3F2A.bat".
@@ -151,6 +152,7 @@ Public Class frmCer
                 End If
             End If
         Loop While Not proc.WaitForExit(1000)
+        proc.Dispose()
 
         ' Read CSR Files
         If Dir(ftaxpayer) <> "" Then

@@ -119,9 +119,12 @@ Public Class frmWazard
                 WriteToBinaryFile(fPModel, crModel, False)
                 SaveCetificateASCer(fPCert, crModel)
                 flg = True
+            Else
+                MsgBox(crModel.dispositionMessage)
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         View()
     End Sub
@@ -134,8 +137,9 @@ Public Class frmWazard
         Dim strCRM As String
         ' Same quoting rule: the encoded CSR is placed into the JSON text without escaping.
         strCRM = "{""csr"":""" & EncodeBase64(txtCSR.Text) & """}"
-        Dim zatcaUserName As String = txtOTPUser.Text
-        Dim zatcaApiKey As String = txtOTPPass.Text
+        ' The production credentials, which View loads into the production fields.
+        Dim zatcaUserName As String = txtPOTPUser.Text
+        Dim zatcaApiKey As String = txtPOTPPass.Text
 
         ' This handler does not call setPlatFormTypes. It uses PlatformType as last set by the
         ' radio handlers or setTextForm.
@@ -157,6 +161,8 @@ Public Class frmWazard
             WriteToBinaryFile(fPModel, crModel, False)
             SaveCetificateASCer(fPCert, crModel)
 
+        Else
+            MsgBox(crModel.dispositionMessage)
         End If
 
         View()
@@ -389,6 +395,8 @@ Public Class frmWazard
             txtCSInv.Refresh()
             flg = False
         Catch ex As Exception
+            ' Ends the spinner that was running when the call failed.
+            flg = False
             MsgBox(ex.Message)
         End Try
 
@@ -563,6 +571,7 @@ Public Class frmWazard
                 Exit While
             End If
         End While
+        proc.Dispose()
         ' Each output is read only if its file exists. A failed run leaves the earlier contents in
         ' the boxes.
         If Dir(ftaxpayer) <> "" Then
@@ -743,7 +752,9 @@ Public Class frmWazard
             Thread.Sleep(1)
             ' u is not reset between runs, so each spinner resumes where the last stopped and
             ' wraps at 100. Drawing happens from the worker thread.
-            DrawProgress(pnl.CreateGraphics(), New Rectangle(5, 5, 15, 15), u)
+            Using g = pnl.CreateGraphics()
+                DrawProgress(g, New Rectangle(5, 5, 15, 15), u)
+            End Using
             If u = 100 Then
                 u = 0
 

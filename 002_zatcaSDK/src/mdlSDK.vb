@@ -84,10 +84,10 @@ Module mdlSDK
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature")
         Dim nodeDynamicReferenceAfterCertHash As Xml.XmlNode = nodeDynamic.ChildNodes(0).SelectSingleNode("SigningTime")
         nodeDynamic = InvoiceXML.ChildNodes(0).SelectSingleNode("SigningTime")
-        nodeDynamic.ChildNodes(0).InnerText = fGenCertHash()
+        nodeDynamic.ChildNodes(0).InnerText = SigningTime
         nodeDynamic = InvoiceXML.DocumentElement.GetElementsByTagName("ext:ExtensionContent")(0)
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/KeyInfo/X509Data/X509Certificate")
-        nodeDynamic.ChildNodes(0).InnerText = SigningTime
+        nodeDynamic.ChildNodes(0).InnerText = CertSign
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/KeyInfo/X509Data/X509IssuerSerial/X509IssuerName")
         nodeDynamic.ChildNodes(0).InnerText = Cert.GetIssuerName()
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/KeyInfo/X509Data/X509IssuerSerial/X509SerialNumber")
@@ -99,12 +99,12 @@ Module mdlSDK
         CertHash = oSHA.GenerateSHA256String(nodeDynamic.ChildNodes(0).OuterXml)
         CertHash = Convert.ToBase64String(System.Text.Encoding.Default.GetBytes(CertHash))
 
-        nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/KeyInfo/X509Data/X509Certificate")
+        nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/SignatureValue")
         nodeDynamic.ChildNodes(0).InnerText = fGetDigSign()
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/Object/QualifyingProperties/SignedProperties/SignedSignatureProperties/SigningCertificate/Cert/CertDigest/DigestValue")
         nodeDynamic.ChildNodes(0).InnerText = Cert.GetCertHashString()
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/Object/QualifyingProperties/SignedProperties/SignedSignatureProperties/SigningCertificate/Cert/IssuerSerial/X509IssuerName")
-        nodeDynamic.ChildNodes(0).InnerText = CertHash
+        nodeDynamic.ChildNodes(0).InnerText = Cert.GetIssuerName()
         nodeDynamic = InvoiceXML.SelectSingleNode("EInvoice/UBLExtensions/UBLExtension/ExtensionContent/UBLDocumentSignatures/SignatureInformation/Signature/SignedInfo/Reference/DigestValue")
 
         oSHA = New SHA()
@@ -451,7 +451,7 @@ Module mdlSDK
         EInvoice.SelectSingleNode("cac:LegalMonetaryTotal/cbc:TaxInclusiveAmount", nsmgr).Attributes.Item(0).InnerText = vInv.TaxAmountCry
         EInvoice.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PrepaidAmount", nsmgr).InnerText = 0
         EInvoice.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PrepaidAmount", nsmgr).Attributes.Item(0).InnerText = vInv.TaxAmountCry
-        EInvoice.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PayableAmount", nsmgr).InnerText = Format(IIf(vInv.PayableAmount <> "", Val(vInv.TaxInclusiveAmount) - Val(vInv.PayableAmount), 0), "0.00000")
+        EInvoice.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PayableAmount", nsmgr).InnerText = Format(IIf(vInv.PayableAmount <> "", Val(vInv.PayableAmount), 0), "0.00000")
         EInvoice.SelectSingleNode("cac:LegalMonetaryTotal/cbc:PayableAmount", nsmgr).Attributes.Item(0).InnerText = vInv.TaxAmountCry
         Dim vCount As Integer = vInv.LineCount
         Dim invLine As clsInvLine
@@ -942,14 +942,16 @@ Module mdlSDK
                         End If
                     End If
                 Case "standard", "01"
-                    If UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Or UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Then 'VALID INV
+                    If UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Or UCase(vreportingResultsModel.clearanceStatus) = "CLEARED" Then 'VALID INV
                         dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsModel) & "',StatusCode='" & SqlQuote(vreportingResultsModel.reportingStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
                     Else
                         dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
                     End If
             End Select
         Else
-            vreportingResultsModel.reportingStatus = "REPORTED"
+            ' Nothing was sent (SendInv refused): the queue says so.
+            vreportingResultsModel = New Global.zatcaSDK.ReportingResultsModel
+            vreportingResultsModel.reportingStatus = "NOT_REPORTED"
         End If
 
         row("status") = vreportingResultsModel.reportingStatus.ToString
@@ -957,7 +959,7 @@ Module mdlSDK
         Exit Sub
 ErrHDL:
         xmlSign = "Invalid Invoice"
-        vreportingResultsModel.reportingStatus = "REPORTED"
+        vreportingResultsModel.reportingStatus = xmlSign
         row("status") = vreportingResultsModel.reportingStatus.ToString
         row.EndEdit()
     End Sub
@@ -971,6 +973,7 @@ ErrHDL:
             Dim aNew As Org.BouncyCastle.Pkcs.Pkcs10CertificationRequest = obj
             Dim subject As Org.BouncyCastle.Asn1.X509.X509Name = aNew.GetCertificationRequestInfo.Subject
             fGetOrganizationName = subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.O)(0)
+            file.Close()
 
         Catch ex As IO.IOException
             MsgBox("Tax Payer certificate file error " & ex.Message)

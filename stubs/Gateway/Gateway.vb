@@ -44,11 +44,12 @@ Public Class Gateway
             Answer(context, 400, Disposition("The request body is not JSON: " & ex.Message))
             Return
         End Try
-        ' A compliance certificate (POST /compliance) or a renewed production one (PATCH) for an OTP.
+        ' A compliance certificate (POST /compliance) or a renewed production one (PATCH, which the
+        ' production credentials authorize) for an OTP.
         If (method = "POST" AndAlso path.EndsWith("/compliance")) OrElse (method = "PATCH" AndAlso path.EndsWith("/production/csids")) Then
             If String.IsNullOrEmpty(context.Request.Headers("OTP")) Then
                 Answer(context, 400, Disposition("The OTP header is missing."))
-            Else
+            ElseIf method = "POST" OrElse Authorized(context, True) IsNot Nothing Then
                 Issue(context, ReadCsr(body), method = "PATCH")
             End If
         ElseIf method = "POST" AndAlso path.EndsWith("/production/csids") Then

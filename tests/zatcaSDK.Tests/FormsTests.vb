@@ -11,7 +11,7 @@ Public Class FormsTests
     End Sub
 
     ''' <summary>Answers the boxes that the handlers open: an OTP into an InputBox, OK to a MsgBox.</summary>
-    Private Shared Function Answering(ByVal otp As String, ByVal shown As List(Of String)) As Timer
+    Friend Shared Function Answering(ByVal otp As String, ByVal shown As List(Of String)) As Timer
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f In Application.OpenForms.OfType(Of Form)().ToList()
@@ -103,6 +103,11 @@ Public Class FormsTests
         Dim w = Wizard()
         Dim answers = Answering("123456", shown)
         Try
+            ' Before the compliance step the gateway refuses the production step, and says why.
+            Click(w, "cmdIssuePCSID_Click")
+            Assert.Equal(1, shown.Count)
+            Assert.False(File.Exists(fPModel))
+
             Click(w, "cmdIssueCCSID_Click")
             Assert.True(File.Exists(fCModel) AndAlso File.Exists(fCCert))
             Dim compliance = ZATCASDK.ReadFromBinaryFile(fCModel)
@@ -114,8 +119,17 @@ Public Class FormsTests
             Assert.Equal(production.binarySecurityToken, w.txtPOTPUser.Text)
             Assert.Contains("BEGIN CERTIFICATE", Decrypt(File.ReadAllText(fPCert)))
 
+            ' An empty OTP: the gateway refuses the renewal, and the wizard says why.
+            answers.Dispose()
+            answers = Answering("", shown)
             Click(w, "cmdReNewPCSID_Click")
-            Assert.Equal(1, shown.Count)
+            Assert.Equal(3, shown.Count)
+            Assert.Equal(production.binarySecurityToken, ZATCASDK.ReadFromBinaryFile(fPModel).binarySecurityToken)
+
+            answers.Dispose()
+            answers = Answering("123456", shown)
+            Click(w, "cmdReNewPCSID_Click")
+            Assert.Equal(4, shown.Count)
             Assert.NotEqual(production.binarySecurityToken, ZATCASDK.ReadFromBinaryFile(fPModel).binarySecurityToken)
 
             Click(w, "Button5_Click")
@@ -140,6 +154,15 @@ Public Class FormsTests
             Click(w, "cmdCompliance_Click")
             Assert.Empty(shown)
             Assert.Equal({"PASS", "PASS", "PASS", "PASS", "PASS", "PASS"}, {w.txtInv.Text, w.txtRInv.Text, w.txtCInv.Text, w.txtSInv.Text, w.txtRSInv.Text, w.txtCSInv.Text})
+
+            ' Compliance credentials the gateway no longer knows: the failure is shown and the spinner stops.
+            Dim compliance = ZATCASDK.ReadFromBinaryFile(fCModel)
+            compliance.secret = "expired"
+            WriteToBinaryFile(fCModel, compliance)
+            Click(w, "cmdCompliance_Click")
+            Assert.Equal(1, shown.Count)
+            Threading.Thread.Sleep(100)
+            Assert.False(CBool(GetType(frmWazard).GetField("flg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
         Finally
             answers.Dispose()
             Restore(w)

@@ -53,7 +53,31 @@ Public Class HelperTests
         Dim file = IO.Path.Combine(env.Folder, "shown.xml")
         IO.File.WriteAllText(file, "<Invoice/>")
         env.Bill.DisplatXML(file)
+    End Sub
+
+    <Fact>
+    Public Sub GenCSR2ReadsOnlyComplianceCredentialsFromItsFile()
+        ' Its fixed Windows path lies under the current folder here (MONO_IOMAP).
         Assert.ThrowsAny(Of IOException)(Sub() env.Bill.genCSR2())
+        Directory.CreateDirectory("c:/pp/wd")
+        Try
+            Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            Using f = File.Create("c:/pp/wd/TestZatca.dat")
+                formatter.Serialize(f, New ComplianceModelResult With {.requestID = "1234"})
+            End Using
+            Dim shown As New List(Of String)
+            Using FormsTests.Answering("", shown)
+                env.Bill.genCSR2()
+                Assert.Equal(1, shown.Count)
+
+                Using f = File.Create("c:/pp/wd/TestZatca.dat")
+                    formatter.Serialize(f, New List(Of String) From {"not credentials"})
+                End Using
+                Assert.Throws(Of Runtime.Serialization.SerializationException)(Sub() env.Bill.genCSR2())
+            End Using
+        Finally
+            Directory.Delete("c:", True)
+        End Try
     End Sub
 
     <Fact>
@@ -81,7 +105,7 @@ Public Class HelperTests
         env.Bill.SetprivateKey = IO.File.ReadAllText(fPrivateKey)
         env.Bill.SetXmlNode = "<Item><Name>Laptop</Name></Item>"
         env.Bill.SetSigningTime = "2026-12-15T10:30:00"
-        Dim sig = "<Signature><SignedInfo><Reference><DigestValue>d</DigestValue></Reference></SignedInfo><KeyInfo><X509Data><X509Certificate>c</X509Certificate>" &
+        Dim sig = "<Signature><SignedInfo><Reference><DigestValue>d</DigestValue></Reference></SignedInfo><SignatureValue>v</SignatureValue><KeyInfo><X509Data><X509Certificate>c</X509Certificate>" &
             "<X509IssuerSerial><X509IssuerName>i</X509IssuerName><X509SerialNumber>s</X509SerialNumber></X509IssuerSerial></X509Data></KeyInfo><Object><QualifyingProperties><SignedProperties>" &
             "<SignedSignatureProperties><SigningCertificate><Cert><DigestValue>d</DigestValue><CertDigest><DigestValue>d</DigestValue></CertDigest><IssuerSerial><X509IssuerName>i</X509IssuerName>" &
             "</IssuerSerial></Cert></SigningCertificate></SignedSignatureProperties></SignedProperties></QualifyingProperties></Object></Signature>"
@@ -94,13 +118,16 @@ Public Class HelperTests
         Dim hex As String = New SHA().GenerateSHA256String("<Name>Laptop</Name>")
         Assert.Equal(Convert.ToBase64String(Text.Encoding.Default.GetBytes(hex)), doc.SelectSingleNode(s & "SignedInfo/Reference/DigestValue").InnerText)
         Assert.Contains("Stand-in CA", doc.SelectSingleNode(s & "KeyInfo/X509Data/X509IssuerSerial/X509IssuerName").InnerText)
-        Assert.Equal(env.Bill.GenCertHash(), doc.SelectSingleNode("EInvoice/SigningTime").InnerText)
+        ' Each value in its own node: the time, the certificate, the issuer, the signature.
+        Assert.Equal("2026-12-15T10:30:00", doc.SelectSingleNode("EInvoice/SigningTime").InnerText)
+        Assert.Equal(raw, doc.SelectSingleNode(s & "KeyInfo/X509Data/X509Certificate").InnerText)
+        Assert.Contains("Stand-in CA", doc.SelectSingleNode(s & "Object/QualifyingProperties/SignedProperties/SignedSignatureProperties/SigningCertificate/Cert/IssuerSerial/X509IssuerName").InnerText)
         Dim key = Org.BouncyCastle.Security.PublicKeyFactory.CreateKey(Convert.FromBase64String(QRValues(env.Bill.GetInvoiceModel(SignedCopy()).QR)(7)))
         Dim verifier = Org.BouncyCastle.Security.SignerUtilities.GetSigner("SHA-256withECDSA")
         verifier.Init(False, key)
         Dim data = Text.Encoding.UTF8.GetBytes(hex)
         verifier.BlockUpdate(data, 0, data.Length)
-        Assert.True(verifier.VerifySignature(Convert.FromBase64String(doc.SelectSingleNode(s & "KeyInfo/X509Data/X509Certificate").InnerText)))
+        Assert.True(verifier.VerifySignature(Convert.FromBase64String(doc.SelectSingleNode(s & "SignatureValue").InnerText)))
     End Sub
 
     ''' <summary>SignDocument on an unsigned invoice, with a certificate file and the key file.</summary>

@@ -24,6 +24,7 @@ Public Class InvoiceXmlTests
         Assert.Equal("10:30:00", At(doc, "cbc:IssueTime"))
         Assert.Equal("388", At(doc, "cbc:InvoiceTypeCode"))
         Assert.Equal("2", At(doc, "cbc:LineCountNumeric"))
+        Assert.Equal(Onboarded.VAT, At(doc, "cac:AccountingSupplierParty/cac:Party/cbc:EndpointID"))
         Assert.Equal("", At(doc, "ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/*/*/ds:Signature/ds:SignatureValue"))
         Dim order = doc.DocumentElement.ChildNodes.OfType(Of XmlElement)().Select(Function(e) e.Name).ToList()
         Assert.Equal({"ext:UBLExtensions", "cbc:ID", "cbc:ProfileID", "cbc:UUID", "cbc:IssueDate", "cbc:IssueTime", "cbc:InvoiceTypeCode", "cbc:DocumentCurrencyCode", "cbc:TaxCurrencyCode", "cbc:LineCountNumeric"}, order.Take(10))
@@ -99,6 +100,7 @@ Public Class InvoiceXmlTests
         Assert.Equal({"Laptop", "Bread"}, doc.DocumentElement.SelectNodes("cac:InvoiceLine/cac:Item/cbc:Name", GetNsMgr(doc)).OfType(Of XmlNode).Select(Function(n) n.InnerText))
         Assert.Equal("100.00", At(doc, "cac:InvoiceLine[1]/cac:Price/cac:AllowanceCharge/cbc:Amount"))
         Assert.Equal("Fatoora Samples LTD", At(doc, "cac:AccountingCustomerParty/cac:Party/cac:PartyLegalEntity/cbc:RegistrationName"))
+        Assert.Equal("1045.00000", At(doc, "cac:LegalMonetaryTotal/cbc:PayableAmount"))
         Assert.Contains(inv.UUID, File.ReadAllText("UBL2.1/xml/Standard_InvoiceActual.xml"))
 
         inv.InvoiceTypeCode = "510"

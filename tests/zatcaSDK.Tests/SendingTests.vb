@@ -65,15 +65,41 @@ Public Class SendingTests
         Assert.Contains("compliance_request_id", wrongRequest.dispositionMessage)
         Assert.Contains("Unknown credentials", sdk.Getproductioncsids(compliance.binarySecurityToken, "wrong", "{""compliance_request_id"": """ & compliance.requestID & """}").dispositionMessage)
 
-        Dim renewed = sdk.GetReNewProductioncsids(AcceptJLanguage.Arabic, "", "", "{""csr"":""" & EncodeBase64(csr) & """}", "123456")
+        ' Renewal takes the production credentials besides the OTP.
+        Dim renewal = "{""csr"":""" & EncodeBase64(csr) & """}"
+        Assert.Contains("Unknown credentials", sdk.GetReNewProductioncsids(AcceptJLanguage.Arabic, compliance.binarySecurityToken, compliance.secret, renewal, "123456").dispositionMessage)
+        Dim production = ZATCASDK.ReadFromBinaryFile(fPModel)
+        Dim renewed = sdk.GetReNewProductioncsids(AcceptJLanguage.Arabic, production.binarySecurityToken, production.secret, renewal, "123456")
         Assert.Equal("ISSUED", renewed.dispositionMessage)
-        Assert.NotEqual(ZATCASDK.ReadFromBinaryFile(fPModel).binarySecurityToken, renewed.binarySecurityToken)
+        Assert.NotEqual(production.binarySecurityToken, renewed.binarySecurityToken)
     End Sub
 
     Private Shared Function Run(ByVal db As ADODB.Connection, ByVal sql As String, ByVal id As String) As ADODB.Recordset
         Dim cmd As New ADODB.Command With {.ActiveConnection = db, .CommandText = sql}
         cmd.Parameters.Append(cmd.CreateParameter("ID", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 20, id))
         Return cmd.Execute()
+    End Function
+
+    ''' <summary>The tblInvoices row once the sending thread has updated it.</summary>
+    Private Shared Function Updated(ByVal db As ADODB.Connection, ByVal id As String) As ADODB.Recordset
+        Dim row As ADODB.Recordset = Nothing
+        For i = 1 To 100
+            row = Run(db, "select updated, StatusCode, XmlStat, ValRes from tblInvoices where ID = ?", id)
+            If row.Fields("updated").Value IsNot DBNull.Value Then Exit For
+            Threading.Thread.Sleep(200)
+        Next
+        Return row
+    End Function
+
+    ''' <summary>An invoice's status in the sending queue, as the caller reads the queue.</summary>
+    Private Function QueueStatus(ByVal no As String) As Object
+        Dim queue = env.Bill.GetTblXmlSending()
+        queue.MoveFirst()
+        While Not queue.EOF
+            If queue.Fields("InvoiceNo").Value = no Then Return queue.Fields("status").Value
+            queue.MoveNext()
+        End While
+        Return Nothing
     End Function
 
     <Fact>
@@ -87,12 +113,7 @@ Public Class SendingTests
         Try
             Signed(Standard("500"))
             Signed(Simplified("501"))
-            Dim row As ADODB.Recordset = Nothing
-            For i = 1 To 100
-                row = Run(db, "select updated, StatusCode, XmlStat, ValRes from tblInvoices where ID = ?", "500")
-                If row.Fields("updated").Value IsNot DBNull.Value Then Exit For
-                Threading.Thread.Sleep(200)
-            Next
+            Dim row = Updated(db, "500")
             Assert.Equal("Y", row.Fields("updated").Value)
             Assert.Equal("REPORTED", row.Fields("StatusCode").Value)
             Assert.Equal("388", row.Fields("XmlStat").Value)
@@ -111,6 +132,19 @@ Public Class SendingTests
                 queue.MoveNext()
             End While
             Assert.True(found)
+
+            ' A database without the invoices table: the row can't be updated, and the queue doesn't say REPORTED.
+            Dim empty As New ADODB.Connection
+            empty.Open("Data Source=" & IO.Path.Combine(env.Folder, "empty.db"))
+            env.Bill.setDBConn = empty
+            Signed(Standard("502"))
+            Dim status As Object = Nothing
+            For i = 1 To 50
+                status = QueueStatus("502")
+                If Convert.ToString(status) <> "" Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal("Invalid Invoice", status)
         Finally
             env.Bill.AutoXMLSending = False
         End Try
@@ -123,7 +157,7 @@ Public Class SendingTests
         Dim model = env.Bill.GetInvoiceModel(path)
         Dim results As dbResultsCollection = Nothing
 
-        env.Bill.Reporting(model, True, path, results, "")
+        Assert.True(env.Bill.Reporting(model, True, path, results, ""))
         Assert.Equal(2, results.Count)
         Assert.Equal("invalid-invoice-hash", results.Item(1).InvoiceNo)
         Assert.Equal("ERROR", results.Item(1).InvState)

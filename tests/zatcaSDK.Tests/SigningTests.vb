@@ -46,6 +46,28 @@ Public Class SigningTests
     End Sub
 
     <Fact>
+    Public Sub SigningFailuresComeBackOnTheModel()
+        ' A folder that isn't there: nothing is written or signed.
+        Dim unwritten = env.Bill.GenerateSignedXML(Simplified("104"), "", IO.Path.Combine(env.Folder, "missing", "104.xml"))
+        Assert.True(String.IsNullOrEmpty(unwritten.invoice))
+        Assert.Contains("could not be written", unwritten.ErrorMessage)
+
+        ' A key file that holds no key: the signing error comes back, and the unsigned invoice stays.
+        Dim path = IO.Path.Combine(env.Folder, "105.xml")
+        Dim keyFile = fPrivateKey
+        fPrivateKey = IO.Path.Combine(env.Folder, "not-a-key.pem")
+        File.WriteAllText(fPrivateKey, "not a key")
+        Try
+            Dim unsigned = env.Bill.GenerateSignedXML(Simplified("105"), "", path)
+            Assert.True(String.IsNullOrEmpty(unsigned.invoice))
+            Assert.Contains("private key", unsigned.ErrorMessage)
+            Assert.Equal("SME105", At(Read(File.ReadAllText(path)), "cbc:ID"))
+        Finally
+            fPrivateKey = keyFile
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub QRTotalFollowsThePayableAmountWithItsLength()
         Dim inv = Simplified("103")
         inv.PayableAmount = "1000046.00"
