@@ -44,7 +44,7 @@ Module Module1
         End
     End Sub
     Public Sub delFileBackZip(folderPath As String)
-        Dim flag, i As Integer
+        Dim i As Integer
         Dim sourceFile = Path.GetFileNameWithoutExtension(sourcePath)
         If Directory.Exists(folderPath) Then
             ' Only this database's backups, as CompressFile names them: other databases' zips, and
@@ -57,8 +57,7 @@ Module Module1
                 For i = 0 To files.Count - 21
                     ' The match is case-insensitive against the full path, and a nonzero InStr
                     ' counts as True.
-                    flag = InStr(files(i), sourceFile, CompareMethod.Text)
-                    If flag Then File.Delete(files(i))
+                    If InStr(files(i), sourceFile, CompareMethod.Text) Then File.Delete(files(i))
                 Next
             End If
         End If
