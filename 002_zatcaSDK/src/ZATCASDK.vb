@@ -50,8 +50,7 @@ Public Class ZATCASDK
         Dim ModelResult As New ComplianceModelResult
         ' Reporting authenticates with the production credentials file, while compliance checks
         ' use the compliance file.
-        Dim fileName As String = mdlSDK.fPModel
-        ModelResult = ReadFromBinaryFile(fileName)
+        ModelResult = ReadFromBinaryFile(fPModel)
 
         ' The binary security token is the Basic-auth user name and the secret is its password.
         Dim username As String = ModelResult.binarySecurityToken
@@ -89,8 +88,7 @@ Public Class ZATCASDK
 
                         Using sr As New StreamReader(resp.GetResponseStream())
                             Dim json As String = sr.ReadToEnd()
-                            Dim _resultObjCSID As ReportingResultsModel = JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
-                            Return _resultObjCSID
+                            Return JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
                         End Using
 
                     Else
@@ -113,8 +111,7 @@ Public Class ZATCASDK
                             ' The error body has the same shape as a success body, so the
                             ' platform's validation messages reach the caller through the same
                             ' model.
-                            Dim _errorResultsModel As ReportingResultsModel = JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
-                            Return _errorResultsModel
+                            Return JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
                         End Using
                     End Using
                 End Using
@@ -160,8 +157,7 @@ Public Class ZATCASDK
                     If resp.StatusCode = HttpStatusCode.OK Or resp.StatusCode = HttpStatusCode.Accepted Then
                         Using sr As New StreamReader(resp.GetResponseStream())
                             Dim json As String = sr.ReadToEnd()
-                            Dim _resultObjCSID As ReportingResultsModel = JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
-                            Return _resultObjCSID
+                            Return JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
                         End Using
                     Else
                         _ReportingResultsModel.status = "400"
@@ -231,8 +227,7 @@ Public Class ZATCASDK
                     If resp.StatusCode = HttpStatusCode.OK Or resp.StatusCode = HttpStatusCode.Accepted Then
                         Using sr As New StreamReader(resp.GetResponseStream())
                             Dim json As String = sr.ReadToEnd()
-                            Dim ComplianceResults As ReportingResultsModel = JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
-                            Return ComplianceResults
+                            Return JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
                         End Using
                     Else
                         _ReportingResultsModel.validationResults.status = "400"
@@ -251,8 +246,7 @@ Public Class ZATCASDK
                     Using errorStream As Stream = errorResponse.GetResponseStream()
                         Using reader = New StreamReader(errorStream)
                             Dim json As String = reader.ReadToEnd()
-                            Dim _errorResultsModel As ReportingResultsModel = JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
-                            Return _errorResultsModel
+                            Return JsonConvert.DeserializeObject(Of ReportingResultsModel)(json)
                         End Using
                     End Using
                 End Using
@@ -269,7 +263,6 @@ Public Class ZATCASDK
     ' -- The onBoarding API 
     ' ------------------------------------------------------------
     Public Function ConnectZatcaApiGetCSID4Complaint(csr As String, ByRef username As String, ByRef secret As String, modelpath As String, Certpath As String) As ComplianceModelResult
-        Dim status As Boolean = False
         Dim _ResultObj As New ComplianceModelResult
 
         Dim url As String = MainURL & "/compliance"
@@ -277,8 +270,8 @@ Public Class ZATCASDK
             'Write csr exported from open ssl to another file encoding base64and append it to json object with key csr
             'Csr is text file has the content of csr generated from openssl libarary - output (content) of the csr.txt file
             'Convert the csr content into a base64 string
-            Dim by As Byte() = Encoding.UTF8.GetBytes(csr)
-            Dim csrString As String = Convert.ToBase64String(by)
+            Dim csrBytes As Byte() = Encoding.UTF8.GetBytes(csr)
+            Dim csrString As String = Convert.ToBase64String(csrBytes)
 
             Dim _CSRRequest As New CSRRequest()
             _CSRRequest.csr = csrString
@@ -360,8 +353,7 @@ Public Class ZATCASDK
                     If resp.StatusCode = HttpStatusCode.OK Then
                         Using sr As New StreamReader(resp.GetResponseStream())
                             Dim json As String = sr.ReadToEnd()
-                            Dim _resultObjCSID As ComplianceModelResult = JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
-                            Return _resultObjCSID
+                            Return JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
                         End Using
                     Else
                         _ComplianceModelResult.dispositionMessage = "400"
@@ -378,8 +370,7 @@ Public Class ZATCASDK
                     Using errorStream As Stream = errorResponse.GetResponseStream()
                         Using reader = New StreamReader(errorStream)
                             Dim json As String = reader.ReadToEnd()
-                            Dim _errorResultsModel As ComplianceModelResult = JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
-                            Return _errorResultsModel
+                            Return JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
                         End Using
                     End Using
                 End Using
@@ -401,8 +392,7 @@ Public Class ZATCASDK
         Dim url As String = MainURL + "/production/csids"
         Try
             Dim ModelResult As New ComplianceModelResult
-            Dim fileName As String = mdlSDK.fPModel
-            ModelResult = ReadFromBinaryFile(fileName)
+            ModelResult = ReadFromBinaryFile(fPModel)
             Dim httpWebRequest As HttpWebRequest = CType(HttpWebRequest.Create(url), HttpWebRequest)
             ' Renewal uses PATCH on the same URL that issues production certificates with POST;
             ' the method alone selects renewal.
@@ -430,8 +420,7 @@ Public Class ZATCASDK
                     If resp.StatusCode = HttpStatusCode.OK Then
                         Using sr As New StreamReader(resp.GetResponseStream())
                             Dim json As String = sr.ReadToEnd()
-                            Dim _resultObjCSID As ComplianceModelResult = JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
-                            Return _resultObjCSID
+                            Return JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
                         End Using
                     Else
                         _ComplianceModelResult.dispositionMessage = "400"
@@ -446,8 +435,7 @@ Public Class ZATCASDK
                     Using errorStream As Stream = errorResponse.GetResponseStream()
                         Using reader = New StreamReader(errorStream)
                             Dim json As String = reader.ReadToEnd()
-                            Dim _errorResultsModel As ComplianceModelResult = JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
-                            Return _errorResultsModel
+                            Return JsonConvert.DeserializeObject(Of ComplianceModelResult)(json)
                         End Using
                     End Using
                 End Using
@@ -481,11 +469,11 @@ Public Class ZATCASDK
         Dim encoded As String
         ' Joins user and password with a colon. For example, user "ab" and password "cd" give
         ' "ab:cd", which encodes to "YWI6Y2Q=".
-        Dim juiCn As String = userId + ":" + password
+        Dim credentials As String = userId + ":" + password
         Dim toEncodeAsBytes() As Byte
         ' ASCII encoding turns any non-ASCII character into "?", so the token and secret must be
         ' plain ASCII to authenticate.
-        toEncodeAsBytes = System.Text.Encoding.ASCII.GetBytes(juiCn)
+        toEncodeAsBytes = System.Text.Encoding.ASCII.GetBytes(credentials)
 
         encoded = Convert.ToBase64String(toEncodeAsBytes)
         ' The space after "Basic" is part of the header format the server parses.
