@@ -224,13 +224,13 @@ Public Class ComClassBILL
     ''' </returns>
     Function GenerateSignedXML(ByVal vInv As clsInvoice, ByVal CerPass As String, ByVal DocSingedName As String, Optional ByVal forCompliance As Boolean = False) As InvoiceModel
 
-        Dim invoceModel As New InvoiceModel
-        Dim vCert As String
-        If forCompliance Then vCert = fCCert Else vCert = fPCert
+        Dim invoiceModel As New InvoiceModel
+        Dim certPath As String
+        If forCompliance Then certPath = fCCert Else certPath = fPCert
 
-        invoceModel = fGenerateSignedXML(vInv, DocSingedName, vCert)
+        invoiceModel = fGenerateSignedXML(vInv, DocSingedName, certPath)
 
-        If Not invoceModel.invoice = "" And Not forCompliance And vAutoXMLSending And Left(vInv.InvoiceTypeCodeName, 2) = "01" Then
+        If Not invoiceModel.invoice = "" And Not forCompliance And vAutoXMLSending And Left(vInv.InvoiceTypeCodeName, 2) = "01" Then
             Dim vFname As String
             vFname = System.IO.Path.GetFileName(DocSingedName)
 
@@ -238,7 +238,7 @@ Public Class ComClassBILL
 
         End If
 
-        Return invoceModel
+        Return invoiceModel
     End Function
     Function GenCSR(ByVal cCSR As clsCSR) As String
         vCSR = cCSR
@@ -249,22 +249,22 @@ Public Class ComClassBILL
 #End Region
 
     Sub DisplatXML(ByVal fPath As String)
-        Dim o As Object
-        o = CreateObject("MSXML2.DOMDocument")
-        o.load(fPath)
-        o.async = True
-        o = Nothing
+        Dim doc As Object
+        doc = CreateObject("MSXML2.DOMDocument")
+        doc.load(fPath)
+        doc.async = True
+        doc = Nothing
     End Sub
 
 #Region ":: IssuSerial   GET"
     Sub genCSR2()
-        Dim thing As Object
+        Dim credentials As Object
         Using stream As System.IO.Stream = System.IO.File.Open("c:\pp\wd\TestZatca.dat", IO.FileMode.Open)
             Dim bformatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
             ' The file holds a ComplianceModelResult, the one serializable class here; no other type is made from it.
             bformatter.Binder = New ComplianceModelResultBinder()
 
-            thing = bformatter.Deserialize(stream)
+            credentials = bformatter.Deserialize(stream)
         End Using
 
         MsgBox("using class DONE.")
@@ -308,9 +308,6 @@ Public Class ComClassBILL
 
         Dim request As New InvoiceModelRq
 
-        Dim vRSTR As String = ""
-        Dim errMessage As String = ""
-        Dim status = "ACCEPTED"
         model = fGetInvoiceModel(PathXmlInv)
 
         request.invoice = model.invoice
@@ -354,8 +351,7 @@ Public Class ComClassBILL
 #End Region
 
     Function Reporting(ByVal dataObj As InvoiceModel, ByVal flag As Boolean, ByVal PathSigned As String, ByRef dbResult As dbResultsCollection, ByRef compXML As String) As Boolean
-        Dim rrsult As Object
-        Dim vPath As String
+        Dim result As Object
         Dim compRslt As New ComplianceModelResult
         Dim instance As New ZATCASDK
 
@@ -370,17 +366,17 @@ Public Class ComClassBILL
         request.invoice = dataObj.invoice
         request.invoiceHash = dataObj.invoiceHash
         request.uuid = dataObj.uuid
-        rrsult = instance.CallReportingInvoices(Clearance_Status.Disabled, AcceptJLanguage.English, Newtonsoft.Json.JsonConvert.SerializeObject(request))
+        result = instance.CallReportingInvoices(Clearance_Status.Disabled, AcceptJLanguage.English, Newtonsoft.Json.JsonConvert.SerializeObject(request))
 
-        If rrsult.validationResults.errorMessages.Count > 0 Then
-            For i = 0 To rrsult.validationResults.errorMessages.Count - 1
+        If result.validationResults.errorMessages.Count > 0 Then
+            For i = 0 To result.validationResults.errorMessages.Count - 1
                 Dim dbResults As New dbResults
-                dbResults.Erorrs = rrsult.validationResults.errorMessages(i).message
-                dbResults.InvDate = rrsult.validationResults.errorMessages(i).category
-                dbResults.InvoiceNo = rrsult.validationResults.errorMessages(i).code
-                dbResults.InvState = rrsult.validationResults.errorMessages(i).status
-                dbResults.InvType = rrsult.validationResults.errorMessages(i).type
-                dbResults.Warning = rrsult.validationResults.status
+                dbResults.Erorrs = result.validationResults.errorMessages(i).message
+                dbResults.InvDate = result.validationResults.errorMessages(i).category
+                dbResults.InvoiceNo = result.validationResults.errorMessages(i).code
+                dbResults.InvState = result.validationResults.errorMessages(i).status
+                dbResults.InvType = result.validationResults.errorMessages(i).type
+                dbResults.Warning = result.validationResults.status
                 dbResult.Add(dbResults)
 
             Next
@@ -408,7 +404,7 @@ Public Class ComClassBILL
 
 
     Function CallComplianceInvoices(ByVal dataObj As InvoiceModel, ByVal flag As Boolean, ByVal PathSigned As String, ByRef dbResult As dbResultsCollection, ByRef compXML As String) As Boolean
-        Dim rrsult As Object
+        Dim result As Object
         Dim compRslt As New ComplianceModelResult
         Dim instance As New ZATCASDK
 
@@ -421,17 +417,17 @@ Public Class ComClassBILL
 
         Dim jsonInput As String = Newtonsoft.Json.JsonConvert.SerializeObject(request)
         dbResult = New dbResultsCollection
-        rrsult = instance.CallComplianceInvoices(AcceptJLanguage.English, jsonInput)
+        result = instance.CallComplianceInvoices(AcceptJLanguage.English, jsonInput)
 
-        If rrsult.validationResults.errorMessages.Count > 0 Then
-            For i = 0 To rrsult.validationResults.errorMessages.Count - 1
+        If result.validationResults.errorMessages.Count > 0 Then
+            For i = 0 To result.validationResults.errorMessages.Count - 1
                 Dim dbResults As New dbResults
-                dbResults.Erorrs = rrsult.validationResults.errorMessages(i).message
-                dbResults.InvDate = rrsult.validationResults.errorMessages(i).category
-                dbResults.InvoiceNo = rrsult.validationResults.errorMessages(i).code
-                dbResults.InvState = rrsult.validationResults.errorMessages(i).status
-                dbResults.InvType = rrsult.validationResults.errorMessages(i).type
-                dbResults.Warning = rrsult.validationResults.status
+                dbResults.Erorrs = result.validationResults.errorMessages(i).message
+                dbResults.InvDate = result.validationResults.errorMessages(i).category
+                dbResults.InvoiceNo = result.validationResults.errorMessages(i).code
+                dbResults.InvState = result.validationResults.errorMessages(i).status
+                dbResults.InvType = result.validationResults.errorMessages(i).type
+                dbResults.Warning = result.validationResults.status
                 dbResult.Add(dbResults)
             Next
         End If
@@ -440,8 +436,8 @@ Public Class ComClassBILL
     End Function
 
     Function GetHashInvoice(xml As String)
-        Dim sp As New SDKNETFrameWorkLib.BLL.EInvoiceSigningLogic()
-        Return sp.TransformXML(xml)
+        Dim signingLogic As New SDKNETFrameWorkLib.BLL.EInvoiceSigningLogic()
+        Return signingLogic.TransformXML(xml)
     End Function
 
     Function DecodeBase64c(ByVal v As String) As String
@@ -453,7 +449,6 @@ Public Class ComClassBILL
 
     Sub SetPlatformType()
 
-        Dim URL As String
         Try
             Dim tr As TextReader = New StreamReader(ftaxpayer)
             Dim pr As New PemReader(tr)
@@ -462,11 +457,11 @@ Public Class ComClassBILL
 
             Dim seq As DerSequence = csr.GetCertificationRequestInfo().Attributes.OfType(Of DerSequence)().First(Function(o) o.OfType(Of DerObjectIdentifier)().Any(Function(oo) oo.Id = "1.2.840.113549.1.9.14"))
             Dim [set] As DerSet = seq.OfType(Of DerSet)().First()
-            Dim a As DerOctetString = GetAsn1ObjectRecursive(Of DerOctetString)([set].OfType(Of DerSequence)().First(), "1.3.6.1.4.1.311.20.2")
-            Dim cCustID1 = Asn1Object.FromByteArray(a.GetOctets())
-            Dim X As String = cCustID1.ToString()
+            Dim titleSeq As DerOctetString = GetAsn1ObjectRecursive(Of DerOctetString)([set].OfType(Of DerSequence)().First(), OID_Req_Title)
+            Dim title = Asn1Object.FromByteArray(titleSeq.GetOctets())
+            Dim titleStr As String = title.ToString()
 
-            Select Case X
+            Select Case titleStr
                 Case "ZATCA-Code-Signing"
                     PlatformType = cPlatformType.Core
                     MainURL = My.Settings.GatewayURL & "/core"
@@ -484,18 +479,17 @@ Public Class ComClassBILL
     End Sub
 
     Public Function ValidateEInvoice(ByVal PathXmlInv As String, ByVal Pih As String) As SDKNETFrameWorkLib.GeneralLogic.Result
-        Dim basichash As String
-        Dim aInstance As New SDKNETFrameWorkLib.BLL.EInvoiceValidator
-        Dim passowrd As String
-        Dim cert1 = New System.Security.Cryptography.X509Certificates.X509Certificate2(TextToByteArray(Decrypt(System.IO.File.ReadAllText(fCCert))), passowrd)
+        Dim certificateBase64 As String
+        Dim validator As New SDKNETFrameWorkLib.BLL.EInvoiceValidator
+        Dim password As String
+        Dim certificate = New System.Security.Cryptography.X509Certificates.X509Certificate2(TextToByteArray(Decrypt(System.IO.File.ReadAllText(fCCert))), password)
         Dim PrivatKey As String
         PrivatKey = System.IO.File.ReadAllText(fPrivateKey)
-        basichash = Convert.ToBase64String(cert1.RawData)
-        ValidateEInvoice = aInstance.ValidateEInvoice(PathXmlInv, basichash, Pih)
+        certificateBase64 = Convert.ToBase64String(certificate.RawData)
+        ValidateEInvoice = validator.ValidateEInvoice(PathXmlInv, certificateBase64, Pih)
     End Function
 
     Function ValidateCustomer(ByVal vBuyer As clsBuyer) As msgErrCustomer
-        Dim rrsult As New validationResultsModel
         Dim msg As New msgErrCustomer
         With vBuyer
             If Trim(.IDTax) <> "" Then
@@ -531,22 +525,22 @@ Public Class ComClassBILL
     ByVal dt As DataTable) As ADODB.Recordset
 
         ' ADO's Recordset, made through its ProgId.
-        Dim cn As ADODB.Recordset = DirectCast(CreateObject("ADODB.Recordset"), ADODB.Recordset)
+        Dim rs As ADODB.Recordset = DirectCast(CreateObject("ADODB.Recordset"), ADODB.Recordset)
 
         ' Create the ADO Recordset columns from the DataTable columns.
         For Each col As DataColumn In dt.Columns
-            cn.Fields.Append(col.ColumnName, ADODB.DataTypeEnum.adVarChar,
+            rs.Fields.Append(col.ColumnName, ADODB.DataTypeEnum.adVarChar,
                 col.MaxLength, ADODB.FieldAttributeEnum.adFldIsNullable)
         Next
-        cn.Open()
+        rs.Open()
         ' Create the ADO Recordset rows from the DataTable rows.
         For Each row As DataRow In dt.Rows
-            cn.AddNew()
+            rs.AddNew()
             For Each col As DataColumn In dt.Columns
-                cn.Fields(col.ColumnName).Value = row(col)
+                rs.Fields(col.ColumnName).Value = row(col)
             Next
         Next
-        Return cn
+        Return rs
     End Function
 #End Region
 
