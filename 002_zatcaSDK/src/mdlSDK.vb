@@ -121,8 +121,8 @@ Module mdlSDK
     Public Function fSignDocument(xmlPath As String, CertSign As String, PrivateKey As String) As SDKNETFrameWorkLib.GeneralLogic.Result
         Dim eInvoiceSigningLogic As New SDKNETFrameWorkLib.BLL.EInvoiceSigningLogic
         Dim output As New SDKNETFrameWorkLib.GeneralLogic.Result
-        Dim cert0 As Security.Cryptography.X509Certificates.X509Certificate2 = New Security.Cryptography.X509Certificates.X509Certificate2(CertSign)
-        CertSign = Convert.ToBase64String(cert0.RawData)
+        Dim certificate As Security.Cryptography.X509Certificates.X509Certificate2 = New Security.Cryptography.X509Certificates.X509Certificate2(CertSign)
+        CertSign = Convert.ToBase64String(certificate.RawData)
         PrivateKey = IO.File.ReadAllText(PrivateKey)
 
         output = eInvoiceSigningLogic.SignDocument(xmlPath, CertSign, PrivateKey)
@@ -252,7 +252,7 @@ Module mdlSDK
             Dim root As Xml.XmlElement = doc.DocumentElement
             Dim invoiceHash As Xml.XmlNode = root.SelectSingleNode("ext:UBLExtensions/ext:UBLExtension/ext:ExtensionContent/sig:UBLDocumentSignatures/sac:SignatureInformation/ds:Signature/ds:SignedInfo/ds:Reference/ds:DigestValue", GetNsMgr(doc))
             Dim uuid As Xml.XmlNode = root.SelectSingleNode("cbc:UUID", GetNsMgr(doc))
-            Dim KIT As Xml.XmlNode = root.SelectSingleNode("cbc:InvoiceTypeCode", GetNsMgr(doc))
+            Dim invoiceTypeCode As Xml.XmlNode = root.SelectSingleNode("cbc:InvoiceTypeCode", GetNsMgr(doc))
             Dim nodes As Xml.XmlNodeList = root.SelectNodes("cac:AdditionalDocumentReference", GetNsMgr(doc))
             Dim itemNode As Xml.XmlNode = nodes(2).SelectSingleNode("cac:Attachment/cbc:EmbeddedDocumentBinaryObject", GetNsMgr(doc))
 
@@ -263,8 +263,8 @@ Module mdlSDK
             result.invoiceHash = invoiceHash.InnerText
             result.uuid = uuid.InnerText
             result.invoice = base64
-            result.subType = Left(KIT.Attributes(0).InnerText, 2)
-            result.invoiceType = KIT.InnerText
+            result.subType = Left(invoiceTypeCode.Attributes(0).InnerText, 2)
+            result.invoiceType = invoiceTypeCode.InnerText
             result.QR = itemNode.InnerText.ToString
 
         Catch ex As Exception
@@ -273,7 +273,6 @@ Module mdlSDK
         Return result
     End Function
     Public Function GetSignTime(docStr As String) As String
-        Dim result As New InvoiceModel
         Dim doc As New Xml.XmlDocument
         Dim SignTime As String = ""
         Try
@@ -544,17 +543,12 @@ Module mdlSDK
     End Function
     Public Function fCreateXMLInv(vInv As clsInvoice, DocSingedPath As String) As Chilkat.StringBuilder
         Dim ubl2_1 As New UBLInvoices
-        Dim aux As Chilkat.StringBuilder
-        aux = ubl2_1.GetInvoiceXML(vInv, DocSingedPath)
-        fCreateXMLInv = aux
+        fCreateXMLInv = ubl2_1.GetInvoiceXML(vInv, DocSingedPath)
     End Function
     Public Function fGenerateSignedXML(vInv As clsInvoice, DocSingedName As String, CertificationPath As String) As InvoiceModel
         Dim ubl2_1 As New UBLInvoices
-        Dim invoiceModel As New InvoiceModel
-        Dim vXML As String = ""
-        invoiceModel = ubl2_1.GenerateSignedXML(vInv, CertificationPath, vXML, DocSingedName)
-
-        fGenerateSignedXML = invoiceModel
+        Dim certPass As String = ""
+        fGenerateSignedXML = ubl2_1.GenerateSignedXML(vInv, CertificationPath, certPass, DocSingedName)
     End Function
     Public Function DecodeBase64(ByVal value As String) As String
         Dim valueBytes = System.Convert.FromBase64String(value)
@@ -599,9 +593,9 @@ Module mdlSDK
         Dim vUUID As String
         Dim uuid As Guid = Guid.NewGuid()
         vUUID = uuid.ToString()
-        Dim pTaxAmoy As Single
+        Dim pTaxInclusiveAmount As Single
         Dim pSubAmount
-        pTaxAmoy = Format(115, "0.00000")
+        pTaxInclusiveAmount = Format(115, "0.00000")
         Dim pTaxTotalAmount As String
         pTaxTotalAmount = Format(15, "0.00000")
         Dim LineAmount As Single
@@ -657,16 +651,16 @@ Module mdlSDK
 
 
             If fTotalDis > 0 Then
-                Dim vAllChagrg As clsAllowanceCharge
+                Dim vAllowanceCharge As clsAllowanceCharge
                 .AllowanceChargeCount = 1
-                vAllChagrg = New clsAllowanceCharge
-                vAllChagrg.ChargeIndicator = "false"
-                vAllChagrg.AllowanceChargeReason = "discount"
-                vAllChagrg.AllowanceTotalAmount = fTotalDis
-                vAllChagrg.TaxCategory = "standard"
-                vAllChagrg.Percent = 0
-                vAllChagrg.TaxSchemeID = "VAT"
-                .AllowanceChargeList(0) = vAllChagrg
+                vAllowanceCharge = New clsAllowanceCharge
+                vAllowanceCharge.ChargeIndicator = "false"
+                vAllowanceCharge.AllowanceChargeReason = "discount"
+                vAllowanceCharge.AllowanceTotalAmount = fTotalDis
+                vAllowanceCharge.TaxCategory = "standard"
+                vAllowanceCharge.Percent = 0
+                vAllowanceCharge.TaxSchemeID = "VAT"
+                .AllowanceChargeList(0) = vAllowanceCharge
             End If
 
             .ChargeTotalAmount = "0.00000"
@@ -676,7 +670,7 @@ Module mdlSDK
             .LineExtensionAmount = Format(Val(LineAmount), "0.00000") 'Summation of all line total amounts (qty*price)
 
             .TaxExclusiveAmount = Format(Val(.LineExtensionAmount) + Val(.ChargeTotalAmount) - Val(.AllowanceTotalAmount), "0.00000")
-            .TaxInclusiveAmount = Format(pTaxAmoy, "0.00000")
+            .TaxInclusiveAmount = Format(pTaxInclusiveAmount, "0.00000")
             .PrepaidAmount = 0 'Paid after invoice issuance
 
 
@@ -740,9 +734,9 @@ Module mdlSDK
 
         End With
 
-        Dim ubl2_1 As New ComClassBILL
+        Dim bill As New ComClassBILL
         Dim result As InvoiceModel = New InvoiceModel
-        result = ubl2_1.GenerateSignedXML(vInv, "", tempFilePathA, True)
+        result = bill.GenerateSignedXML(vInv, "", tempFilePathA, True)
         If result.invoice <> "" Then
             Return tempFilePathA
         Else
@@ -759,20 +753,20 @@ Module mdlSDK
             Dim file As New IO.StreamReader(ftaxpayer)
             Dim reader As New Org.BouncyCastle.OpenSsl.PemReader(file)
             Dim obj As Object = reader.ReadObject()
-            Dim aNew As Org.BouncyCastle.Pkcs.Pkcs10CertificationRequest = obj
-            Dim subject As Org.BouncyCastle.Asn1.X509.X509Name = aNew.GetCertificationRequestInfo.Subject
+            Dim request As Org.BouncyCastle.Pkcs.Pkcs10CertificationRequest = obj
+            Dim subject As Org.BouncyCastle.Asn1.X509.X509Name = request.GetCertificationRequestInfo.Subject
             vCSR.C = CStr(subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.C)(0))
             vCSR.CN = CStr(subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.CN)(0))
             vCSR.O = CStr(subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.O)(0))
             vCSR.OU = CStr(subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.OU)(0))
 
-            Dim skiAsn1 = aNew.GetCertificationRequestInfo().Attributes.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(Function(o) (o.OfType(Of Org.BouncyCastle.Asn1.DerObjectIdentifier)()).Any(Function(oo) oo.Id = "1.2.840.113549.1.9.14"))
-            Dim snkiAsn1 = skiAsn1.OfType(Of Org.BouncyCastle.Asn1.DerSet)().First()
-            Dim subjectAlternateName As Org.BouncyCastle.Asn1.DerOctetString = GetAsn1ObjectRecursive(Of Org.BouncyCastle.Asn1.DerOctetString)(snkiAsn1.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(), OID_Req_SubjectAlternativeName)
+            Dim extensionRequest = request.GetCertificationRequestInfo().Attributes.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(Function(o) (o.OfType(Of Org.BouncyCastle.Asn1.DerObjectIdentifier)()).Any(Function(oo) oo.Id = "1.2.840.113549.1.9.14"))
+            Dim extensions = extensionRequest.OfType(Of Org.BouncyCastle.Asn1.DerSet)().First()
+            Dim subjectAlternateName As Org.BouncyCastle.Asn1.DerOctetString = GetAsn1ObjectRecursive(Of Org.BouncyCastle.Asn1.DerOctetString)(extensions.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(), OID_Req_SubjectAlternativeName)
             Dim generalNames As Org.BouncyCastle.Asn1.X509.GeneralNames = Org.BouncyCastle.Asn1.X509.GeneralNames.GetInstance(Org.BouncyCastle.Asn1.Asn1Object.FromByteArray(subjectAlternateName.GetOctets))
             Dim directoryName = generalNames.GetNames()
 
-            Dim titleSeq As Org.BouncyCastle.Asn1.DerOctetString = GetAsn1ObjectRecursive(Of Org.BouncyCastle.Asn1.DerOctetString)(snkiAsn1.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(), OID_Req_Title)
+            Dim titleSeq As Org.BouncyCastle.Asn1.DerOctetString = GetAsn1ObjectRecursive(Of Org.BouncyCastle.Asn1.DerOctetString)(extensions.OfType(Of Org.BouncyCastle.Asn1.DerSequence)().First(), OID_Req_Title)
             Dim title As Org.BouncyCastle.Asn1.Asn1Object = Org.BouncyCastle.Asn1.Asn1Object.FromByteArray(titleSeq.GetOctets())
             Dim titleStr As String = title.ToString()
             Select Case titleStr
@@ -801,9 +795,9 @@ Module mdlSDK
             Return sequence.OfType(Of T).First()
         End If
         For Each subsequence In sequence.OfType(Of Org.BouncyCastle.Asn1.DerSequence)()
-            Dim resuslt As T = GetAsn1ObjectRecursive(Of T)(subsequence, id)
-            If Not IsNothing(resuslt) Then
-                Return resuslt
+            Dim result As T = GetAsn1ObjectRecursive(Of T)(subsequence, id)
+            If Not IsNothing(result) Then
+                Return result
             End If
         Next
         Return Nothing
@@ -839,36 +833,35 @@ Module mdlSDK
 #Region "Encrypt/Decrypt"
     Public Function Encrypt(text As String) As String
 
-        Dim frame As New Security.Cryptography.RijndaelManaged
-        Dim str As Byte() = System.Text.Encoding.Unicode.GetBytes(text)
+        Dim algorithm As New Security.Cryptography.RijndaelManaged
+        Dim plainBytes As Byte() = System.Text.Encoding.Unicode.GetBytes(text)
         Dim deriveBytes As New System.Security.Cryptography.Rfc2898DeriveBytes(key, New Byte() {&H1, &H2, &H3, &H4, &H5, &H6, &H7, &H8})
-        frame.Key = deriveBytes.GetBytes(32)
-        frame.IV = deriveBytes.GetBytes(16)
+        algorithm.Key = deriveBytes.GetBytes(32)
+        algorithm.IV = deriveBytes.GetBytes(16)
         Dim ms As New System.IO.MemoryStream
-        Dim cs As New Security.Cryptography.CryptoStream(ms, frame.CreateEncryptor, Security.Cryptography.CryptoStreamMode.Write)
-        cs.Write(str, 0, str.Length)
+        Dim cs As New Security.Cryptography.CryptoStream(ms, algorithm.CreateEncryptor, Security.Cryptography.CryptoStreamMode.Write)
+        cs.Write(plainBytes, 0, plainBytes.Length)
         cs.Close()
         Return System.Convert.ToBase64String(ms.ToArray)
     End Function
     Public Function Decrypt(cipherText As String) As String
         On Error Resume Next
-        Dim _algorithm As New Security.Cryptography.RijndaelManaged
-        Dim text As Byte() = System.Convert.FromBase64String(cipherText)
+        Dim algorithm As New Security.Cryptography.RijndaelManaged
+        Dim cipherBytes As Byte() = System.Convert.FromBase64String(cipherText)
         Dim deriveBytes As New System.Security.Cryptography.Rfc2898DeriveBytes(key, New Byte() {&H1, &H2, &H3, &H4, &H5, &H6, &H7, &H8})
-        _algorithm.Key = deriveBytes.GetBytes(32)
-        _algorithm.IV = deriveBytes.GetBytes(16)
-        Dim ms As New System.IO.MemoryStream(text)
-        Dim cs As New Security.Cryptography.CryptoStream(ms, _algorithm.CreateDecryptor, Security.Cryptography.CryptoStreamMode.Read)
-        Dim res(text.Length - 1) As Byte
-        Dim len As Integer = cs.Read(res, 0, res.Length)
+        algorithm.Key = deriveBytes.GetBytes(32)
+        algorithm.IV = deriveBytes.GetBytes(16)
+        Dim ms As New System.IO.MemoryStream(cipherBytes)
+        Dim cs As New Security.Cryptography.CryptoStream(ms, algorithm.CreateDecryptor, Security.Cryptography.CryptoStreamMode.Read)
+        Dim plainBytes(cipherBytes.Length - 1) As Byte
+        Dim len As Integer = cs.Read(plainBytes, 0, plainBytes.Length)
         ms.Close()
         cs.Close()
-        Return System.Text.Encoding.Unicode.GetString(res, 0, len)
+        Return System.Text.Encoding.Unicode.GetString(plainBytes, 0, len)
     End Function
 #End Region
     Public Function TextToByteArray(text As String) As Byte()
-        Dim oEncoding As Encoding = Encoding.UTF8
-        Return oEncoding.GetBytes(text)
+        Return Encoding.UTF8.GetBytes(text)
     End Function
 #Region "Send XML"
     Sub addXmlforSend(ID As String, ByRef xmlSign As String, sPathXML As String)
@@ -891,17 +884,16 @@ Module mdlSDK
 
     Private Sub SendXML(row As DataRow)
 
-        Dim vRes As String
+        Dim invoiceNo As String
         Dim i As Integer
         Dim vreportingResultsModel As New Global.zatcaSDK.ReportingResultsModel
-        Dim cert1 As String
         Dim sPath As String
         Dim sInv As String
-        Dim validationResultsModel As String
+        Dim validationResultsJson As String
         Dim xmlSign As String
         Dim vComClassBILL As New ComClassBILL
         On Error GoTo ErrHDL
-        vRes = row("InvoiceNo").ToString
+        invoiceNo = row("InvoiceNo").ToString
         xmlSign = row("xmlSign").ToString
         sPath = row("path").ToString
         i = InStr(xmlSign, ";", vbBinaryCompare)
@@ -915,37 +907,37 @@ Module mdlSDK
         End If
         xmlSign = sPath & sInv
 
-        cert1 = vComClassBILL.GetSecret_PCSID(fPModel, "")
+        vComClassBILL.GetSecret_PCSID(fPModel, "")
 
         vreportingResultsModel = vComClassBILL.SendInv(xmlSign, "")
 
         If vreportingResultsModel IsNot Nothing Then
-            validationResultsModel = vComClassBILL.SerializeObject(vreportingResultsModel.validationResults)
+            validationResultsJson = vComClassBILL.SerializeObject(vreportingResultsModel.validationResults)
             Select Case vreportingResultsModel.subType
                 Case "simplified", "02"
                     If vreportingResultsModel.status <> "reporting" Then
                         If UCase(vreportingResultsModel.clearanceStatus) = "CLEARED" Or UCase(vreportingResultsModel.clearanceStatus) = "REPORTED" Then 'VALID INV
                             If vreportingResultsModel.invoiceHash = "" Then
-                                dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsModel) & "',StatusCode='" & SqlQuote(vreportingResultsModel.clearanceStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                                dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsJson) & "',StatusCode='" & SqlQuote(vreportingResultsModel.clearanceStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                             Else
-                                dbConn.Execute("update tblInvoices set signDoc='" & SqlQuote(vreportingResultsModel.invoiceHash) & "', base64Sent='',InvSent='',ZatResponseSt='',SignRes='',SignResSTime='',ValRes='" & vComClassBILL.EncodeBase64c(validationResultsModel) & "',StatusCode='" & SqlQuote(vreportingResultsModel.clearanceStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                                dbConn.Execute("update tblInvoices set signDoc='" & SqlQuote(vreportingResultsModel.invoiceHash) & "', base64Sent='',InvSent='',ZatResponseSt='',SignRes='',SignResSTime='',ValRes='" & vComClassBILL.EncodeBase64c(validationResultsJson) & "',StatusCode='" & SqlQuote(vreportingResultsModel.clearanceStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                             End If
 
                         Else
-                            dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                            dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                         End If
                     Else
                         If UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Or UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Then 'VALID INV
-                            dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsModel) & "',StatusCode='" & SqlQuote(vreportingResultsModel.reportingStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                            dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsJson) & "',StatusCode='" & SqlQuote(vreportingResultsModel.reportingStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                         Else
-                            dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                            dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                         End If
                     End If
                 Case "standard", "01"
                     If UCase(vreportingResultsModel.reportingStatus) = "REPORTED" Or UCase(vreportingResultsModel.clearanceStatus) = "CLEARED" Then 'VALID INV
-                        dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsModel) & "',StatusCode='" & SqlQuote(vreportingResultsModel.reportingStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                        dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c(validationResultsJson) & "',StatusCode='" & SqlQuote(vreportingResultsModel.reportingStatus) & "',StatusTime='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',updated='Y',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                     Else
-                        dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(vRes) & "'")
+                        dbConn.Execute("update tblInvoices set ValRes='" & vComClassBILL.EncodeBase64c("Valid invoice" & Replace(vreportingResultsModel.status, vbCrLf, "") & ":") & "',Updated='e',XmlStat='" & SqlQuote(vreportingResultsModel.invoiceType) & "' Where ID='" & SqlQuote(invoiceNo) & "'")
                     End If
             End Select
         Else
@@ -958,8 +950,7 @@ Module mdlSDK
         row.EndEdit()
         Exit Sub
 ErrHDL:
-        xmlSign = "Invalid Invoice"
-        vreportingResultsModel.reportingStatus = xmlSign
+        vreportingResultsModel.reportingStatus = "Invalid Invoice"
         row("status") = vreportingResultsModel.reportingStatus.ToString
         row.EndEdit()
     End Sub
@@ -970,8 +961,8 @@ ErrHDL:
             Dim file As New IO.StreamReader(ftaxpayer)
             Dim reader As New Org.BouncyCastle.OpenSsl.PemReader(file)
             Dim obj As Object = reader.ReadObject()
-            Dim aNew As Org.BouncyCastle.Pkcs.Pkcs10CertificationRequest = obj
-            Dim subject As Org.BouncyCastle.Asn1.X509.X509Name = aNew.GetCertificationRequestInfo.Subject
+            Dim request As Org.BouncyCastle.Pkcs.Pkcs10CertificationRequest = obj
+            Dim subject As Org.BouncyCastle.Asn1.X509.X509Name = request.GetCertificationRequestInfo.Subject
             fGetOrganizationName = subject.GetValueList(Org.BouncyCastle.Asn1.X509.X509Name.O)(0)
             file.Close()
 
