@@ -32,27 +32,27 @@ Public Class UBLInvoices
         signature.SigNamespaceUri = "http://www.w3.org/2000/09/xmldsig#"
         signature.SignedInfoCanonAlg = "C14N"
         signature.SignedInfoDigestMethod = "sha256"
-        Dim keyInfoXml2 As New Chilkat.Xml()
-        keyInfoXml2.Tag = "KeyInfo"
-        keyInfoXml2.AddAttribute("Id", "mykey")
-        keyInfoXml2.AddAttribute("xmlns", "signature")
-        keyInfoXml2.UpdateAttrAt("X509Data", True, "Xmlns:ds", "http://www.w3.org/2000/09/xmldsig#")
-        keyInfoXml2.UpdateChildContent("X509Data|X509Certificate", "")
-        keyInfoXml2.UpdateAttrAt("KeyValue|RSAKeyValue|Modulus", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#")
-        keyInfoXml2.UpdateChildContent("KeyValue|RSAKeyValue|Modulus", "")
-        keyInfoXml2.UpdateChildContent("KeyValue|RSAKeyValue|Exponent", "")
-        keyInfoXml2.UpdateChildContent("KeyValue|RSAKeyValue|Exponent", "")
-        signature.AddObject("", keyInfoXml2.GetXml(), "", "")
-        Dim refXml3 As New Chilkat.Xml()
-        refXml3.Tag = "Transforms"
-        refXml3.UpdateAttrAt("Transform", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#enveloped-signature")
-        refXml3.UpdateChildContent("Transform", "")
-        refXml3.UpdateAttrAt("Transform#1", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#enveloped-signature")
-        refXml3.UpdateChildContent("Transform#1", "")
-        refXml3.UpdateAttrAt("", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#enveloped-signature")
-        refXml3.UpdateChildContent("", "")
-        refXml3.UpdateAttrAt("", True, "Algorithm", "")
-        signature.AddSameDocRef2("", "sha256", refXml3, "")
+        Dim keyInfoXml As New Chilkat.Xml()
+        keyInfoXml.Tag = "KeyInfo"
+        keyInfoXml.AddAttribute("Id", "mykey")
+        keyInfoXml.AddAttribute("xmlns", "signature")
+        keyInfoXml.UpdateAttrAt("X509Data", True, "Xmlns:ds", "http://www.w3.org/2000/09/xmldsig#")
+        keyInfoXml.UpdateChildContent("X509Data|X509Certificate", "")
+        keyInfoXml.UpdateAttrAt("KeyValue|RSAKeyValue|Modulus", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#")
+        keyInfoXml.UpdateChildContent("KeyValue|RSAKeyValue|Modulus", "")
+        keyInfoXml.UpdateChildContent("KeyValue|RSAKeyValue|Exponent", "")
+        keyInfoXml.UpdateChildContent("KeyValue|RSAKeyValue|Exponent", "")
+        signature.AddObject("", keyInfoXml.GetXml(), "", "")
+        Dim refXml As New Chilkat.Xml()
+        refXml.Tag = "Transforms"
+        refXml.UpdateAttrAt("Transform", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#enveloped-signature")
+        refXml.UpdateChildContent("Transform", "")
+        refXml.UpdateAttrAt("Transform#1", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#enveloped-signature")
+        refXml.UpdateChildContent("Transform#1", "")
+        refXml.UpdateAttrAt("", True, "Algorithm", "http://www.w3.org/2000/09/xmldsig#enveloped-signature")
+        refXml.UpdateChildContent("", "")
+        refXml.UpdateAttrAt("", True, "Algorithm", "")
+        signature.AddSameDocRef2("", "sha256", refXml, "")
         signature.SetRefIdAttr("", "myKeyInfoId")
         signature.AddObjectRef("http://www.w3.org/2000/09/xmldsig#", "sha256", "", "", "signature")
 
@@ -66,15 +66,12 @@ Public Class UBLInvoices
             Return objInvoiceModel
         End If
 
-        Dim zatcaQR As New BLL.QRValidator
         Dim objSig As New BLL.EInvoiceSigningLogic
         Dim objResult As New GeneralLogic.Result
 
-        Dim objX As New X509Certificate
-
         Dim CertText As String
         Dim CertBytes() As Byte
-        Dim EncryptedCert As String
+        Dim CertBase64 As String
         Dim mCertificate As X509Certificate2
         Dim PrivateKey As String
 
@@ -87,14 +84,12 @@ Public Class UBLInvoices
         mCertificate = New X509Certificate2(CertBytes, CertPass)
 
         PrivateKey = System.IO.File.ReadAllText(PrivateKeyPath)
-        ' Despite its name, this is the certificate's raw encoded bytes in Base64, not an
-        ' encrypted value. The signer receives it together with the private key text read from the
-        ' mdlSDK.fPrivateKey path.
-        EncryptedCert = Convert.ToBase64String(mCertificate.RawData)
+        ' The certificate's raw encoded bytes in Base64. The signer receives them together with
+        ' the private key text read from the mdlSDK.fPrivateKey path.
+        CertBase64 = Convert.ToBase64String(mCertificate.RawData)
 
-        objResult = objSig.SignDocument(DocSingedPath, EncryptedCert, PrivateKey)
+        objResult = objSig.SignDocument(DocSingedPath, CertBase64, PrivateKey)
 
-        Dim strSigned As String = objResult.ResultedValue
         objInvoiceModel.ErrorMessage = objResult.ErrorMessage
         ' A failed signing leaves the unsigned file as it is and returns the model with its error.
         If objResult.ErrorMessage <> "" Then Return objInvoiceModel
@@ -102,8 +97,6 @@ Public Class UBLInvoices
         ' The signed text replaces the unsigned file in place. fFixQR2XML and fGetInvoiceModel
         ' both read DocSingedPath, so this write has to come before them.
         File.WriteAllText(DocSingedPath, objResult.ResultedValue)
-
-        Dim QR As New BLL.QRValidator()
 
         fFixQR2XML(DocSingedPath, Invoice.IssueTime, Invoice.PayableAmount)
 
@@ -187,7 +180,7 @@ Public Class UBLInvoices
 
         End If
 
-        If Not CBool(Invoice.InvoiceTypeCode = "381") And Not CBool(Invoice.InvoiceTypeCode = "383") And CBool(Val(Invoice.PrepaidAmount) = 0) Then
+        If Not Invoice.InvoiceTypeCode = "381" And Not Invoice.InvoiceTypeCode = "383" And Val(Invoice.PrepaidAmount) = 0 Then
             outerXml.UpdateChildContent("cbc:LineCountNumeric", Invoice.LineCount)
 
         End If
@@ -343,15 +336,15 @@ Public Class UBLInvoices
                 outerXml.UpdateAttrAt(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:ID", x), True, "schemeAgencyID", "3")
             End If
             outerXml.UpdateChildContent(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:ID", x), Invoice.TaxCategoryList(i).TaxCategory)
-            outerXml.UpdateChildContent(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:Percent", x), CStr(Invoice.TaxCategoryList(i).Percent))
+            outerXml.UpdateChildContent(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:Percent", x), Invoice.TaxCategoryList(i).Percent)
             If Invoice.TaxCategoryList(i).TaxCategory.Trim = "O" Then
                 outerXml.UpdateAttrAt(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cac:TaxScheme|cbc:ID", x), True, "schemeID", "UN/ECE 5305")
                 outerXml.UpdateAttrAt(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cac:TaxScheme|cbc:ID", x), True, "schemeAgencyID", "3")
             End If
             If Invoice.TaxCategoryList(i).TaxCategory.Trim <> "O" Then
-                ' CStr and Trim throw on a Nothing Reason, so every category other than "O" needs
-                ' a non-Nothing Reason.
-                outerXml.UpdateChildContent(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:TaxExemptionReasonCode", x), CStr(Invoice.TaxCategoryList(i).ReasonCode).Trim)
+                ' Trim throws on a Nothing ReasonCode or Reason, so every category other than "O"
+                ' needs both.
+                outerXml.UpdateChildContent(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:TaxExemptionReasonCode", x), Invoice.TaxCategoryList(i).ReasonCode.Trim)
                 outerXml.UpdateChildContent(String.Format("cac:TaxTotal|cac:TaxSubtotal[{0}]|cac:TaxCategory|cbc:TaxExemptionReason", x), Invoice.TaxCategoryList(i).Reason.Trim)
 
             End If
