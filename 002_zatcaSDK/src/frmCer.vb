@@ -1,9 +1,9 @@
 Imports System.IO
 Public Class frmCer
-    Dim obj As ComplianceModelResult
+    Dim cModel As ComplianceModelResult
 
 
-    Private Sub Form1_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+    Private Sub frmCer_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         View()
         setTextForm()
     End Sub
@@ -69,18 +69,18 @@ Public Class frmCer
             ' The compliance access data is shown only when the model file exists and a compliance
             ' certificate was read; both sides are always evaluated.
             If File.Exists(fCModel) And txtCCert.Text <> "" Then
-                obj = ZATCASDK.ReadFromBinaryFile(fCModel)
-                If Not IsNothing(obj.binarySecurityToken) Then
-                    txtOTPUser.Text = obj.binarySecurityToken
+                cModel = ZATCASDK.ReadFromBinaryFile(fCModel)
+                If Not IsNothing(cModel.binarySecurityToken) Then
+                    txtOTPUser.Text = cModel.binarySecurityToken
                 End If
-                If Not IsNothing(obj.secret) Then
-                    txtOTPPass.Text = obj.secret
+                If Not IsNothing(cModel.secret) Then
+                    txtOTPPass.Text = cModel.secret
                 End If
-                If Not IsNothing(obj.requestID) Then
-                    txtCertRequestID.Text = obj.requestID
+                If Not IsNothing(cModel.requestID) Then
+                    txtCertRequestID.Text = cModel.requestID
                 End If
                 ' The field holds nothing after loading; only the text boxes keep the values.
-                obj = Nothing
+                cModel = Nothing
             End If
             If File.Exists(fPModel) And txtPCert.Text <> "" Then
                 Dim pModel As ComplianceModelResult = ZATCASDK.ReadFromBinaryFile(fPModel)
@@ -100,9 +100,8 @@ Public Class frmCer
     End Function
     Private Sub GenCSR()
         ' Get temp path and files
-        Dim tempFiles As String = System.IO.Path.GetTempPath() ' Get the path of the temporary folder
-        Dim tmpFile As String = System.IO.Path.GetTempFileName() ' Get a temporary file name
-        Dim exc As String = System.IO.Path.GetTempFileName() ' Get another temp file name
+        Dim confFile As String = System.IO.Path.GetTempFileName() ' Get a temporary file name
+        Dim batFile As String = System.IO.Path.GetTempFileName() ' Get another temp file name
 
         Dim CSRxConf As String = ""
         Dim CSRxBat As String
@@ -117,22 +116,22 @@ Public Class frmCer
 
         CSRxBat = My.Settings.CSRBAT
         ' replace path
-        CSRxBat = String.Format(CSRxBat, CertFolderPath, tmpFile, fPrivateKey, fPublicKey, ftaxpayer)
+        CSRxBat = String.Format(CSRxBat, CertFolderPath, confFile, fPrivateKey, fPublicKey, ftaxpayer)
         ' fill in template with txt box fields
         CSRxConf = String.Format(CSRxConf, txtCN.Text, txtContry.Text, txtOUN.Text, txtON.Text, txtSN.Text, txtOID.Text, txtInvType.Text, txtAdd.Text, txtBusCate.Text)
-        ' Replace extension of exc to bat ext; the empty temp file of the old name goes.
-        File.Delete(exc)
-        exc = Strings.Left(exc, Len(exc) - 3)
+        ' Replace extension of batFile to bat ext; the empty temp file of the old name goes.
+        File.Delete(batFile)
+        batFile = Strings.Left(batFile, Len(batFile) - 3)
         ' Swaps the ".tmp" ending for ".bat" so it runs as a batch file, e.g. "tmp3F2A.tmp"
         ' becomes "tmp3F2A.bat".
-        exc = exc & "bat"
+        batFile = batFile & "bat"
 
         ' Save Templates
-        System.IO.File.WriteAllText(exc, CSRxBat)
-        System.IO.File.WriteAllText(tmpFile, CSRxConf)
+        System.IO.File.WriteAllText(batFile, CSRxBat)
+        System.IO.File.WriteAllText(confFile, CSRxConf)
 
         ' Call EXE to create CSR Files
-        Dim startInfo As ProcessStartInfo = New ProcessStartInfo(exc)
+        Dim startInfo As ProcessStartInfo = New ProcessStartInfo(batFile)
         startInfo.RedirectStandardError = False
         startInfo.RedirectStandardOutput = False
         startInfo.CreateNoWindow = False
@@ -168,8 +167,8 @@ Public Class frmCer
 
 
         'delete Temp
-        Kill(exc)
-        Kill(tmpFile)
+        Kill(batFile)
+        Kill(confFile)
 
     End Sub
 
@@ -195,7 +194,7 @@ Public Class frmCer
         setTextForm()
     End Sub
 
-    Private Sub cmdCompliance_Click(sender As Object, e As EventArgs) Handles cmdCreate.Click
+    Private Sub cmdCreate_Click(sender As Object, e As EventArgs) Handles cmdCreate.Click
         Dim frm As New frmWazard
         frm.ShowDialog()
         ' Reloads everything so the certificate and access data the wizard saved appear.

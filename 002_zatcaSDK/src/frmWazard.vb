@@ -3,7 +3,7 @@ Imports Newtonsoft.Json
 Imports System.Threading
 Public Class frmWazard
 
-    Dim obj As ComplianceModelResult
+    Dim cModel As ComplianceModelResult
 
 
     Dim PageIndex As Integer
@@ -31,7 +31,7 @@ Public Class frmWazard
             ' When the check applies, OU must be exactly 10 characters and pass IsNumeric.
             ' Otherwise no CSR is generated.
             If Not IsNumeric(txtOUN.Text) Or Not txtOUN.Text.Length = 10 Then
-                MsgBox("Pls. Inset Correct", 0 + 0, "Error !" & Label7.Text)
+                MsgBox("Pls. Inset Correct", MsgBoxStyle.OkOnly, "Error !" & Label7.Text)
                 txtOUN.Focus()
 
                 Exit Sub
@@ -43,9 +43,8 @@ Public Class frmWazard
 
     Private Sub cmdIssueCCSID_Click(sender As Object, e As EventArgs) Handles cmdIssueCCSID.Click
 
-        Dim zc = New ZATCASDK
-        ' This local hides the form-level obj field.
-        Dim obj As ComplianceModelResult
+        Dim sdk = New ZATCASDK
+        Dim result As ComplianceModelResult
         setPlatFormTypes()
         ' A PlatformType outside these cases leaves MainURL as it was.
         Select Case PlatformType
@@ -59,17 +58,17 @@ Public Class frmWazard
                 MainURL = My.Settings.GatewayURL & "/simulation"
         End Select
 
-        obj = zc.ConnectZatcaApiGetCSID4Complaint(txtCSR.Text, txtOTPUser.Text, txtOTPPass.Text, fCModel, fCCert)
+        result = sdk.ConnectZatcaApiGetCSID4Complaint(txtCSR.Text, txtOTPUser.Text, txtOTPPass.Text, fCModel, fCCert)
         ' Only the token's presence is checked. On success the token and secret replace the OTP
         ' user and password fields.
-        If Not IsNothing(obj.binarySecurityToken) Then
-            txtOTPUser.Text = obj.binarySecurityToken
-            txtOTPPass.Text = obj.secret
+        If Not IsNothing(result.binarySecurityToken) Then
+            txtOTPUser.Text = result.binarySecurityToken
+            txtOTPPass.Text = result.secret
 
 
         Else
 
-            MsgBox(obj.dispositionMessage)
+            MsgBox(result.dispositionMessage)
         End If
 
         View()
@@ -90,8 +89,7 @@ Public Class frmWazard
         View()
     End Sub
     Private Sub cmdIssuePCSID_Click(sender As Object, e As EventArgs) Handles cmdIssuePCSID.Click
-        Dim flg As Boolean = False
-        Dim zc = New ZATCASDK
+        Dim sdk = New ZATCASDK
         setPlatFormTypes()
 
         Select Case PlatformType
@@ -105,20 +103,18 @@ Public Class frmWazard
         End Select
         Try
 
-            Dim postUrl As String = MainURL & "/compliance/invoices"
             Dim zatcaUserName As String = txtOTPUser.Text
             Dim zatcaApiKey As String = txtOTPPass.Text
             ' The request ID is inserted into the JSON text unescaped, so it must not contain
             ' quotes or backslashes.
-            Dim javaScriptSerializer = "{""compliance_request_id"": """ & txtCertRequestID.Text & """}"
-            Dim crModel As ComplianceModelResult = zc.Getproductioncsids(zatcaUserName, zatcaApiKey, javaScriptSerializer)
+            Dim requestJson = "{""compliance_request_id"": """ & txtCertRequestID.Text & """}"
+            Dim crModel As ComplianceModelResult = sdk.Getproductioncsids(zatcaUserName, zatcaApiKey, requestJson)
 
             ' A present binarySecurityToken is the only success test. Only then are the production
             ' model and certificate files overwritten.
             If Not IsNothing(crModel.binarySecurityToken) Then
                 WriteToBinaryFile(fPModel, crModel, False)
                 SaveCetificateASCer(fPCert, crModel)
-                flg = True
             Else
                 MsgBox(crModel.dispositionMessage)
             End If
@@ -131,12 +127,12 @@ Public Class frmWazard
 
     Private Sub cmdReNewPCSID_Click(sender As Object, e As EventArgs) Handles cmdReNewPCSID.Click
 
-        Dim zc = New ZATCASDK
+        Dim sdk = New ZATCASDK
         Dim otp As String
         Dim crModel As ComplianceModelResult
-        Dim strCRM As String
+        Dim requestJson As String
         ' Same quoting rule: the encoded CSR is placed into the JSON text without escaping.
-        strCRM = "{""csr"":""" & EncodeBase64(txtCSR.Text) & """}"
+        requestJson = "{""csr"":""" & EncodeBase64(txtCSR.Text) & """}"
         ' The production credentials, which View loads into the production fields.
         Dim zatcaUserName As String = txtPOTPUser.Text
         Dim zatcaApiKey As String = txtPOTPPass.Text
@@ -154,7 +150,7 @@ Public Class frmWazard
         End Select
         ' InputBox returns "" on Cancel, and that empty OTP is still sent.
         otp = InputBox("OTP")
-        crModel = zc.GetReNewProductioncsids(AcceptJLanguage.Arabic, zatcaUserName, zatcaApiKey, strCRM, otp)
+        crModel = sdk.GetReNewProductioncsids(AcceptJLanguage.Arabic, zatcaUserName, zatcaApiKey, requestJson, otp)
 
         If Not IsNothing(crModel.binarySecurityToken) Then
 
@@ -235,51 +231,47 @@ Public Class frmWazard
             buyer.Zip = "12345"
 
 
-            'Invoice 1 Phase 1 Version
-            Dim i1Phase1Version As String
-            Dim gosi1Phase1Version As String
+            Dim taxInvoicePath As String
+            Dim simplifiedCreditNotePath As String
 
-            Dim inv1Phase1VersionP2 As String
-            Dim inv2Phase1VersionP2 As String
-            Dim inv3Phase1VersionP2 As String
+            Dim debitTaxInvoicePath As String
+            Dim debitSimplifiedInvoicePath As String
+            Dim debitSimplifiedCreditNotePath As String
 
             ' Six sample documents numbered 1 to 6. Tax invoices go with 1 and simplified
             ' documents with 2. Results fill txtInv, txtRInv, txtCInv, txtSInv, txtRSInv and
             ' txtCSInv in that order.
-            i1Phase1Version = CreateInv(1, "Invoice", 1, "TaxInvoice", mySeller, buyer)
+            taxInvoicePath = CreateInv(1, "Invoice", 1, "TaxInvoice", mySeller, buyer)
 
-            Dim inv11Phase1VersionP3 As String = CreateInv(2, "Invoice", 2, "SimplifiedInvoice", mySeller, buyer)
+            Dim simplifiedInvoicePath As String = CreateInv(2, "Invoice", 2, "SimplifiedInvoice", mySeller, buyer)
 
-            gosi1Phase1Version = CreateInv(3, "Invoice", 2, "SimplifiedCreditNote", mySeller, buyer)
+            simplifiedCreditNotePath = CreateInv(3, "Invoice", 2, "SimplifiedCreditNote", mySeller, buyer)
 
-            inv1Phase1VersionP2 = CreateInv(4, "DebitNote", 1, "TaxInvoice", mySeller, buyer)
+            debitTaxInvoicePath = CreateInv(4, "DebitNote", 1, "TaxInvoice", mySeller, buyer)
 
-            inv2Phase1VersionP2 = CreateInv(5, "DebitNote", 2, "SimplifiedInvoice", mySeller, buyer)
+            debitSimplifiedInvoicePath = CreateInv(5, "DebitNote", 2, "SimplifiedInvoice", mySeller, buyer)
 
-            inv3Phase1VersionP2 = CreateInv(6, "DebitNote", 2, "SimplifiedCreditNote", mySeller, buyer)
+            debitSimplifiedCreditNotePath = CreateInv(6, "DebitNote", 2, "SimplifiedCreditNote", mySeller, buyer)
 
 
 
             Dim invModel As New InvoiceModel
-            Dim crModel As New ComplianceModelResult
             Dim bll As New ComClassBILL
-            Dim strCRM As String
+            Dim requestJson As String
             Dim invModelRq As InvoiceModelRq
-            Dim crModel2 As ComplianceModelResult
 
-            Dim c As ZATCASDK
+            Dim sdk As ZATCASDK
             Dim rep As ReportingResultsModel
-            flg = True
+            progressRunning = True
             pnl.Top = txtInv.Top
-            ' The spinner runs on a pool thread until flg turns False. pnl is moved beside the row
-            ' whose result comes next.
+            ' The spinner runs on a pool thread until progressRunning turns False. pnl is moved
+            ' beside the row whose result comes next.
             ThreadPool.QueueUserWorkItem(AddressOf subProgress)
-            crModel2 = New ComplianceModelResult
-            c = New ZATCASDK
-            crModel2 = ZATCASDK.ReadFromBinaryFile(fCModel)
+            sdk = New ZATCASDK
+            ZATCASDK.ReadFromBinaryFile(fCModel)
             invModelRq = New InvoiceModelRq
 
-            invModel = bll.GetInvoiceModel(i1Phase1Version)
+            invModel = bll.GetInvoiceModel(taxInvoicePath)
             ' The same request object is reused for all six documents. Only invoice, invoiceHash
             ' and uuid are replaced each time.
             invModelRq.invoice = invModel.invoice
@@ -288,8 +280,8 @@ Public Class frmWazard
             invModelRq.invoiceHash = invModel.invoiceHash
             invModelRq.uuid = invModel.uuid
 
-            strCRM = JsonConvert.SerializeObject(invModelRq)
-            rep = c.CallComplianceInvoices(AcceptJLanguage.Arabic, strCRM)
+            requestJson = JsonConvert.SerializeObject(invModelRq)
+            rep = sdk.CallComplianceInvoices(AcceptJLanguage.Arabic, requestJson)
             ' A Nothing reply is shown as "Accepted". Otherwise the status from validationResults
             ' is shown.
             If rep Is Nothing Then
@@ -301,102 +293,102 @@ Public Class frmWazard
             ' which would otherwise hold back repainting until the handler ends.
             txtInv.Refresh()
 
-            flg = False
+            progressRunning = False
 
             pnl.Top = txtRInv.Top
             ThreadPool.QueueUserWorkItem(AddressOf subProgress)
 
-            invModel = bll.GetInvoiceModel(inv11Phase1VersionP3)
+            invModel = bll.GetInvoiceModel(simplifiedInvoicePath)
             invModelRq.invoice = invModel.invoice
 
             invModelRq.invoiceHash = invModel.invoiceHash
             invModelRq.uuid = invModel.uuid
-            strCRM = JsonConvert.SerializeObject(invModelRq)
-            rep = c.CallComplianceInvoices(AcceptJLanguage.Arabic, strCRM)
+            requestJson = JsonConvert.SerializeObject(invModelRq)
+            rep = sdk.CallComplianceInvoices(AcceptJLanguage.Arabic, requestJson)
             If rep Is Nothing Then
                 txtRInv.Text = "Accepted"
             Else
                 txtRInv.Text = rep.validationResults.status
             End If
             txtRInv.Refresh()
-            flg = False
+            progressRunning = False
 
             pnl.Top = txtCInv.Top
             ThreadPool.QueueUserWorkItem(AddressOf subProgress)
 
-            invModel = bll.GetInvoiceModel(gosi1Phase1Version)
+            invModel = bll.GetInvoiceModel(simplifiedCreditNotePath)
             invModelRq.invoice = invModel.invoice
 
             invModelRq.invoiceHash = invModel.invoiceHash
             invModelRq.uuid = invModel.uuid
 
-            strCRM = JsonConvert.SerializeObject(invModelRq)
-            rep = c.CallComplianceInvoices(AcceptJLanguage.Arabic, strCRM)
+            requestJson = JsonConvert.SerializeObject(invModelRq)
+            rep = sdk.CallComplianceInvoices(AcceptJLanguage.Arabic, requestJson)
             If rep Is Nothing Then
                 txtCInv.Text = "Accepted"
             Else
                 txtCInv.Text = rep.validationResults.status
             End If
             txtCInv.Refresh()
-            flg = False
+            progressRunning = False
             pnl.Top = txtSInv.Top
             ThreadPool.QueueUserWorkItem(AddressOf subProgress)
 
-            invModel = bll.GetInvoiceModel(inv1Phase1VersionP2)
+            invModel = bll.GetInvoiceModel(debitTaxInvoicePath)
             invModelRq.invoice = invModel.invoice
 
             invModelRq.invoiceHash = invModel.invoiceHash
             invModelRq.uuid = invModel.uuid
 
-            strCRM = JsonConvert.SerializeObject(invModelRq)
-            rep = c.CallComplianceInvoices(AcceptJLanguage.Arabic, strCRM)
+            requestJson = JsonConvert.SerializeObject(invModelRq)
+            rep = sdk.CallComplianceInvoices(AcceptJLanguage.Arabic, requestJson)
             If rep Is Nothing Then
                 txtSInv.Text = "Accepted"
             Else
                 txtSInv.Text = rep.validationResults.status
             End If
             txtSInv.Refresh()
-            flg = False
+            progressRunning = False
             pnl.Top = txtRSInv.Top
             ThreadPool.QueueUserWorkItem(AddressOf subProgress)
 
-            invModel = bll.GetInvoiceModel(inv2Phase1VersionP2)
+            invModel = bll.GetInvoiceModel(debitSimplifiedInvoicePath)
             invModelRq.invoice = invModel.invoice
 
             invModelRq.invoiceHash = invModel.invoiceHash
             invModelRq.uuid = invModel.uuid
 
-            strCRM = JsonConvert.SerializeObject(invModelRq)
-            rep = c.CallComplianceInvoices(AcceptJLanguage.Arabic, strCRM)
+            requestJson = JsonConvert.SerializeObject(invModelRq)
+            rep = sdk.CallComplianceInvoices(AcceptJLanguage.Arabic, requestJson)
             If rep Is Nothing Then
                 txtRSInv.Text = "Accepted"
             Else
                 txtRSInv.Text = rep.validationResults.status
             End If
             txtRSInv.Refresh()
-            flg = False
+            progressRunning = False
             pnl.Top = txtCSInv.Top
 
             ThreadPool.QueueUserWorkItem(AddressOf subProgress)
 
-            invModel = bll.GetInvoiceModel(inv3Phase1VersionP2)
+            invModel = bll.GetInvoiceModel(debitSimplifiedCreditNotePath)
             invModelRq.invoice = invModel.invoice
 
             invModelRq.invoiceHash = invModel.invoiceHash
             invModelRq.uuid = invModel.uuid
 
-            strCRM = JsonConvert.SerializeObject(invModelRq)
-            rep = c.CallComplianceInvoices(AcceptJLanguage.Arabic, strCRM)
+            requestJson = JsonConvert.SerializeObject(invModelRq)
+            rep = sdk.CallComplianceInvoices(AcceptJLanguage.Arabic, requestJson)
             If rep Is Nothing Then
                 txtCSInv.Text = "Accepted"
             Else
                 txtCSInv.Text = rep.validationResults.status
             End If
             txtCSInv.Refresh()
-            flg = False
+            progressRunning = False
         Catch ex As Exception
             ' Ends the spinner that was running when the call failed.
-            flg = False
+            progressRunning = False
             MsgBox(ex.Message)
         End Try
 
@@ -457,27 +449,27 @@ Public Class frmWazard
             ' Requires the compliance certificate text, read above, to be non-empty.
             If File.Exists(fCModel) And txtCCert.Text <> "" Then
 
-                obj = ZATCASDK.ReadFromBinaryFile(fCModel)
-                If Not IsNothing(obj.binarySecurityToken) Then
-                    txtOTPUser.Text = obj.binarySecurityToken
+                cModel = ZATCASDK.ReadFromBinaryFile(fCModel)
+                If Not IsNothing(cModel.binarySecurityToken) Then
+                    txtOTPUser.Text = cModel.binarySecurityToken
                 End If
-                If Not IsNothing(obj.secret) Then
-                    txtOTPPass.Text = obj.secret
+                If Not IsNothing(cModel.secret) Then
+                    txtOTPPass.Text = cModel.secret
                 End If
-                If Not IsNothing(obj.requestID) Then
-                    txtCertRequestID.Text = obj.requestID
+                If Not IsNothing(cModel.requestID) Then
+                    txtCertRequestID.Text = cModel.requestID
                 End If
                 ' Clears the shared field so no stale credentials remain for later code.
-                obj = Nothing
+                cModel = Nothing
             End If
             If File.Exists(fPModel) And txtPCert.Text <> "" Then
-                Dim obj2 As ComplianceModelResult
-                obj2 = ZATCASDK.ReadFromBinaryFile(fPModel)
-                If Not IsNothing(obj2.binarySecurityToken) Then
-                    txtPOTPUser.Text = obj2.binarySecurityToken
+                Dim pModel As ComplianceModelResult
+                pModel = ZATCASDK.ReadFromBinaryFile(fPModel)
+                If Not IsNothing(pModel.binarySecurityToken) Then
+                    txtPOTPUser.Text = pModel.binarySecurityToken
                 End If
-                If Not IsNothing(obj2.secret) Then
-                    txtPOTPPass.Text = obj2.secret
+                If Not IsNothing(pModel.secret) Then
+                    txtPOTPPass.Text = pModel.secret
                 End If
 
 
@@ -488,19 +480,16 @@ Public Class frmWazard
     End Sub
     Private Sub GenCSR()
 
-        Dim tempFile As String = System.IO.Path.GetTempPath()
-        Dim cmdBatFile As String
+        Dim confFile As String
         Dim CSRTemp As String
         Dim CSRData As String
-        Dim aPath As String
+        Dim batFile As String
 
 
-        cmdBatFile = System.IO.Path.GetTempFileName()
-        aPath = System.IO.Path.GetTempFileName()
         ' These are fixed names under CertFolderPath/CSR. That folder must exist, and two runs at
         ' the same time would overwrite each other's files.
-        cmdBatFile = CertFolderPath & "/CSR/AppCSR.TMP"
-        aPath = CertFolderPath & "/CSR/AppCSR.bat"
+        confFile = CertFolderPath & "/CSR/AppCSR.TMP"
+        batFile = CertFolderPath & "/CSR/AppCSR.bat"
 
 
         ' If PlatformType matches no case, CSRTemp stays Nothing and the String.Format below
@@ -526,7 +515,7 @@ Public Class frmWazard
         ' Settings placeholders: {0} is the application folder, {1} the template file, {2} the
         ' private key path, {3} the public key path and {4} the CSR output path. Reordering these
         ' arguments breaks the script.
-        CSRData = String.Format(CSRData, currentDirectory, cmdBatFile, fPrivateKey, fPublicKey, ftaxpayer)
+        CSRData = String.Format(CSRData, currentDirectory, confFile, fPrivateKey, fPublicKey, ftaxpayer)
 
 
         ' Template placeholders are {0} CN, {1} country, {2} OU, {3} O, {4} SN, {5} OID, {6}
@@ -535,15 +524,15 @@ Public Class frmWazard
         CSRTemp = String.Format(CSRTemp, txtCN.Text, txtContry.Text, txtOUN.Text, txtON.Text, txtSN.Text, txtOID.Text, txtInvType.Text, txtAdd.Text, txtBusCate.Text)
 
         ' The helper script is written to ".../CSR/AppCSR.bat" and then started.
-        IO.File.WriteAllText(aPath, CSRData)
-        IO.File.WriteAllText(cmdBatFile, CSRTemp)
+        IO.File.WriteAllText(batFile, CSRData)
+        IO.File.WriteAllText(confFile, CSRTemp)
 
 
 
         Dim proc As Process
 
         Dim procstartinfo As ProcessStartInfo
-        procstartinfo = New ProcessStartInfo(aPath)
+        procstartinfo = New ProcessStartInfo(batFile)
         procstartinfo.RedirectStandardError = False
 
         procstartinfo.RedirectStandardOutput = False
@@ -586,8 +575,8 @@ Public Class frmWazard
         End If
         ' Kill raises an error when the file is absent, so both helper files must still exist at
         ' this point.
-        Kill(aPath)
-        Kill(cmdBatFile)
+        Kill(batFile)
+        Kill(confFile)
     End Sub
 
     Private Sub frmWazard_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
@@ -617,9 +606,9 @@ Public Class frmWazard
         txtPCert.ShortcutsEnabled = False
         View()
         setTextForm()
-        Dim zc = New ComClassBILL
+        Dim bill = New ComClassBILL
         ' The platform is set to dev on this instance whatever radio button is selected.
-        zc.setPlatformType2(cPlatformType.dev)
+        bill.setPlatformType2(cPlatformType.dev)
 
     End Sub
     Private Sub setTextForm()
@@ -719,9 +708,9 @@ Public Class frmWazard
     ''' <summary>
     ''' Shared with the worker in subProgress; setting it False ends the spinner loop.
     ''' </summary>
-    Dim flg As Boolean
-    Private t As Integer
-    Private u As Integer
+    Dim progressRunning As Boolean
+    Private pictureClicks As Integer
+    Private progress As Integer
     Private Sub DrawProgress(ByVal g As Graphics, ByVal rect As Rectangle, ByVal percentage As Single)
         ' Maps a percentage in 0 to 100 to degrees, at 3.6 per percent. For example, 25 gives a 90
         ' degree green arc starting at the top and a 270 degree gray remainder.
@@ -743,24 +732,24 @@ Public Class frmWazard
 
     Private Sub subProgress()
 
-        flg = True
+        progressRunning = True
 
         While True
 
 
-            u = u + 1
+            progress = progress + 1
             Thread.Sleep(1)
-            ' u is not reset between runs, so each spinner resumes where the last stopped and
+            ' progress is not reset between runs, so each spinner resumes where the last stopped and
             ' wraps at 100. Drawing happens from the worker thread.
             Using g = pnl.CreateGraphics()
-                DrawProgress(g, New Rectangle(5, 5, 15, 15), u)
+                DrawProgress(g, New Rectangle(5, 5, 15, 15), progress)
             End Using
-            If u = 100 Then
-                u = 0
+            If progress = 100 Then
+                progress = 0
 
 
             End If
-            If Not flg Then
+            If Not progressRunning Then
                 Exit While
             End If
         End While
@@ -779,8 +768,8 @@ Public Class frmWazard
 
         ' The counter never resets, so from the third click onward the developer option stays
         ' visible.
-        t = t + 1
-        If t >= 3 Then
+        pictureClicks = pictureClicks + 1
+        If pictureClicks >= 3 Then
             RadioButton3.Visible = True
         End If
 

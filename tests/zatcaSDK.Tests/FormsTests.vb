@@ -162,7 +162,7 @@ Public Class FormsTests
             Click(w, "cmdCompliance_Click")
             Assert.Equal(1, shown.Count)
             Threading.Thread.Sleep(100)
-            Assert.False(CBool(GetType(frmWazard).GetField("flg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
+            Assert.False(CBool(GetType(frmWazard).GetField("progressRunning", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w)))
         Finally
             answers.Dispose()
             Restore(w)
